@@ -1,0 +1,831 @@
+using System;
+using System.Collections;
+using System.Data;
+using System.Data.SqlClient;
+
+namespace QUATEVIO
+{
+	public class DBConn
+	{
+		public DBConn()
+		{
+		}
+
+		public static bool DbIsAvailable()
+		{
+			bool tag = true;
+			try
+			{
+				Public.Conn(Public.configXml.Rows[0]["SqlServer"].ToString(),Public.configXml.Rows[0]["SqlUser"].ToString(),Public.DeCode("ESST_PWD",Public.configXml.Rows[0]["SqlPwd"].ToString()));
+			}
+			catch
+			{
+				tag = false;
+			}
+			return tag;
+		}
+
+		public static DataTable TodayItem(string startDate,string endDate)
+		{
+			DataTable dt = new DataTable("Results");
+
+			DataColumn c1 = new DataColumn("姓名/内网用户名");
+			c1.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c1);
+
+			DataColumn c2 = new DataColumn("早餐");
+			c2.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c2);
+
+			DataColumn c3 = new DataColumn("午餐");
+			c3.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c3);
+
+			DataColumn c4 = new DataColumn("晚餐");
+			c4.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c4);
+
+			string sql = "select * from ESST_MAS_Results where autoID > 0";
+			sql = sql + " and doDateTime >= @startDate and doDateTime <= @endDate";
+			
+			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
+			da.SelectCommand.Parameters.AddWithValue("@startDate",startDate ?? "");
+			da.SelectCommand.Parameters.AddWithValue("@endDate",endDate ?? "");
+			DataSet rsDB = new DataSet();
+
+			da.Fill(rsDB,"Rs");
+
+			ArrayList al = new ArrayList();
+			for(int i = 0;i<rsDB.Tables[0].Rows.Count;i++)
+			{
+				DataRow dr = rsDB.Tables[0].Rows[i];
+				bool exist = false;
+				for(int j = 0;j<al.Count;j++)
+				{
+					if(al[j].ToString() == dr["doUserID"].ToString())
+					{
+						exist = true;
+						break;
+					}
+				}
+				if(!exist)
+					al.Add(dr["doUserID"].ToString());
+			}
+
+			int bf2 = 0;
+			int bf3 = 0;
+			int bf4 = 0;
+			for(int i = 0;i<al.Count;i++)
+			{
+				DataRow dr = dt.NewRow();
+				String dataRow = al[i].ToString();
+				dr[0]=GetUserRealName(dataRow)+"/"+dataRow;
+
+				foreach(DataRow dr2 in rsDB.Tables[0].Rows)
+				{
+					if(dr2["doUserID"].ToString() == dataRow)
+					{
+						if(dr2["itemClassID"].ToString()=="001")
+						{
+							dr[1]="√";
+							bf2++;
+						}
+						else if(dr2["itemClassID"].ToString()=="002")
+						{
+							dr[2]="√";
+							bf3++;
+						}
+						else if(dr2["itemClassID"].ToString()=="003")
+						{
+							dr[3]="√";
+							bf4++;
+						}
+					}
+				}
+				dt.Rows.Add(dr);
+			}
+
+			DataRow dr1 = dt.NewRow();
+			dr1[0]="合计";
+			dr1[1]=bf2.ToString();
+			dr1[2]=bf3.ToString();
+			dr1[3]=bf4.ToString();
+			dt.Rows.Add(dr1);
+
+			return dt;
+		}
+
+		public static DataSet GetResults(string userID,string username,string userIP,string startDate,string endDate)
+		{
+			DataTable dt = new DataTable("Results");
+
+			DataColumn c0 = new DataColumn("日期");
+			c0.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c0);
+
+			DataColumn c1 = new DataColumn("姓名/内网用户名");
+			c1.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c1);
+
+			DataColumn c2 = new DataColumn("早餐");
+			c2.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c2);
+
+			DataColumn c3 = new DataColumn("午餐");
+			c3.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c3);
+
+			DataColumn c4 = new DataColumn("晚餐");
+			c4.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c4);
+
+			DataColumn c5 = new DataColumn("确认时间");
+			c5.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c5);
+
+			username = GetUserRealName(userID);
+
+			string sql = "select * from ESST_MAS_Results where autoID > 0";
+			if(userID!="")sql = sql + " and doUserID = @userID";
+			if(userIP!="") sql = sql + " and userIP = @userIP";
+			sql = sql + " and doDateTime >= @startDate and doDateTime <= @endDate";
+			
+			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
+			if(userID!="") da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
+			if(userIP!="") da.SelectCommand.Parameters.AddWithValue("@userIP",userIP ?? "");
+			da.SelectCommand.Parameters.AddWithValue("@startDate",startDate ?? "");
+			da.SelectCommand.Parameters.AddWithValue("@endDate",endDate ?? "");
+			DataSet ds = new DataSet();
+
+			da.Fill(ds,"Rs");
+
+			DateTime startdt = Convert.ToDateTime(startDate);
+			DateTime enddt = Convert.ToDateTime(endDate);
+
+			int c2n = 0;
+			int c3n = 0;
+			int c4n = 0;
+			for(DateTime dt2 = startdt;dt2 <= enddt; dt2 = dt2.AddDays(1))
+			{
+				DataRow dr = dt.NewRow();
+				string v5Text = dt2.Year.ToString()+"-"+dt2.Month.ToString()+"-"+dt2.Day.ToString();
+
+				DateTime dtDB1 = Convert.ToDateTime(v5Text+" 0:00:00");
+				DateTime dtDB2 = Convert.ToDateTime(v5Text+" 23:59:59");
+
+				for(int bi = 0;bi<ds.Tables[0].Rows.Count;bi++)
+				{
+					DateTime dtTem = Convert.ToDateTime(ds.Tables[0].Rows[bi]["doDateTime"].ToString());
+					if(dtTem>dtDB1 && dtTem<dtDB2)
+					{
+						if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="001")
+						{
+							dr["早餐"]="√";
+							c2n++;
+						}
+						else if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="002")
+						{
+							dr["午餐"]="√";
+							c3n++;
+						}
+						else if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="003")
+						{
+							dr["晚餐"]="√";
+							c4n++;
+						}
+						dr["确认时间"]=ds.Tables[0].Rows[bi]["doDateTime"].ToString();
+					}
+				}
+				
+				dr["日期"]=v5Text;
+				dr["姓名/内网用户名"]=userID+"("+username+")";
+				
+				dt.Rows.Add(dr);
+			}
+
+			DataRow dr2 = dt.NewRow();
+			dr2["日期"]="合计";
+			dr2["姓名/内网用户名"]="";
+			dr2["早餐"]=c2n.ToString();
+			dr2["午餐"]=c3n.ToString();
+			dr2["晚餐"]=c4n.ToString();
+			dr2["确认时间"]="";
+			dt.Rows.Add(dr2);
+
+			DataSet results = new DataSet();
+			results.Tables.Add(dt);
+			return results;
+		}
+
+		public static DataSet GetResultsByMonth(DateTime date,string userID)
+		{
+			DataTable dt = new DataTable("Results");
+			DataColumn c0 = new DataColumn("日期");
+			c0.DataType = System.Type.GetType("System.String");
+			dt.Columns.Add(c0);
+
+			DataColumn c1 = new DataColumn("早 餐 ");
+			c1.DataType = System.Type.GetType("System.Int32");
+			dt.Columns.Add(c1);
+
+			DataColumn c2 = new DataColumn("午 餐 ");
+			c2.DataType = System.Type.GetType("System.Int32");
+			dt.Columns.Add(c2);
+
+			DataColumn c3 = new DataColumn("晚 餐 ");
+			c3.DataType = System.Type.GetType("System.Int32");
+			dt.Columns.Add(c3);
+
+			int endDay = int.Parse(Public.GetMonthEndDay(date.Month.ToString()));
+
+			int b1 = 0;
+			int b2 = 0;
+			int b3 = 0;
+			for(int i = 1;i<=endDay;i++)
+			{
+				DataRow dr = dt.NewRow();
+				dr["日期"]=date.Year.ToString()+"年"+date.Month.ToString()+"月"+i.ToString()+"日";
+				
+				string sql = "";
+				string itemDate = date.Year.ToString()+"-"+date.Month.ToString()+"-"+i.ToString();
+				
+				sql = "select count(*) as NC from ESST_MAS_Results where itemClassID = '001' and  doDateTime >= '"+itemDate+" 0:00:00' and doDateTime <= '"+itemDate+" 23:59:59'";
+				if(userID!=null)
+					sql = sql + " and doUserID = @userID";
+				SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
+				if(userID!=null)
+					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
+				DataSet ds = new DataSet();
+				da.Fill(ds,"NCS");
+				int bf1 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				b1 = b1+bf1;
+				dr["早 餐 "]=bf1;
+
+				sql = "select count(*) as NC from ESST_MAS_Results where itemClassID = '002' and  doDateTime >= '"+itemDate+" 0:00:00' and doDateTime <= '"+itemDate+" 23:59:59'";
+				if(userID!=null)
+					sql = sql + " and doUserID = @userID";
+				da = new SqlDataAdapter(sql,Public.conn);
+				if(userID!=null)
+					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
+				ds = new DataSet();
+				da.Fill(ds,"NCS");
+				int bf2 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				b2 = b2+bf2;
+				dr["午 餐 "]=bf2;
+
+				sql = "select count(*) as NC from ESST_MAS_Results where itemClassID = '003' and  doDateTime >= '"+itemDate+" 0:00:00' and doDateTime <= '"+itemDate+" 23:59:59'";
+				if(userID!=null)
+					sql = sql + " and doUserID = @userID";
+				da = new SqlDataAdapter(sql,Public.conn);
+				if(userID!=null)
+					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
+				ds = new DataSet();
+				da.Fill(ds,"NCS");
+				int bf3 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				b3 = b3+bf3;
+				dr["晚 餐 "]=bf3;
+
+				dt.Rows.Add(dr);
+
+			}
+
+			DataRow dr2 = dt.NewRow();
+			dr2["日期"]="合计";
+			dr2["晚 餐 "]=b3;
+			dr2["早 餐 "]=b1;
+			dr2["午 餐 "]=b2;
+			dt.Rows.Add(dr2);
+
+			DataSet results = new DataSet();
+			results.Tables.Add(dt);
+			return results;
+		}
+
+		public static bool CheckUserByUser(string userName,string pwd)
+		{
+			return false;
+		}
+
+		public static DataTable CheckUserByIP(string ipAddress)
+		{
+			return null;
+		}
+
+		public static string SaveSelected(string alertDate,string itemClassID,string doUserID,string doDateTime,string doIP)
+		{
+			string tag = "OK";
+			Public.conn.Open();
+			try
+			{
+			SqlCommand sc = new SqlCommand("insert into ESST_MAS_Results (itemClassID,doUserID,doDateTime,doIP,name) values (@itemClassID,@doUserID,@doDateTime,@doIP,@name)",Public.conn);
+			sc.Parameters.AddWithValue("@itemClassID",itemClassID ?? "");
+			sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
+			sc.Parameters.AddWithValue("@doDateTime",doDateTime ?? "");
+			sc.Parameters.AddWithValue("@doIP",doIP ?? "");
+			sc.Parameters.AddWithValue("@name",GetUserRealName(doUserID));
+			sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = "保存错误："+eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static string SaveSelected_(string itemClassID,string doUserID,string doDateTime)
+		{
+			string tag = "OK";
+			string tag2 = DeleteSelected_(itemClassID,doUserID,doDateTime);
+			if(tag2!="OK")
+				throw new Exception(tag2);
+			Public.conn.Open();
+			try
+			{
+				SqlCommand sc = new SqlCommand("insert into ESST_MAS_Results (itemClassID,doUserID,doDateTime,name,adminMod) values (@itemClassID,@doUserID,@doDateTime,@name,1)",Public.conn);
+				sc.Parameters.AddWithValue("@itemClassID",itemClassID ?? "");
+				sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
+				sc.Parameters.AddWithValue("@doDateTime",doDateTime+" 1:01:01");
+				sc.Parameters.AddWithValue("@name",GetUserRealName(doUserID));
+				sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = "保存错误："+eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static string DeleteSelected_(string itemClassID,string doUserID,string doDateTime)
+		{
+			string tag = "OK";
+			Public.conn.Open();
+			try
+			{
+				SqlCommand sc = new SqlCommand("delete from ESST_MAS_Results where itemClassID = @itemClassID and ((doDateTime < @dayEnd and doDateTime > @dayStart) or doDateTime = @doDateTime) and doUserID = @doUserID",Public.conn);
+				sc.Parameters.AddWithValue("@itemClassID",itemClassID ?? "");
+				sc.Parameters.AddWithValue("@dayEnd",doDateTime+" 23:59:59");
+				sc.Parameters.AddWithValue("@dayStart",doDateTime+" 0:00:00");
+				sc.Parameters.AddWithValue("@doDateTime",doDateTime ?? "");
+				sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
+				sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = "保存错误："+eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static string DeleteSelected(string alertDate,string itemClassID,string doUserID,string doDateTime,string doIP)
+		{
+			string tag = "OK";
+
+			try
+			{
+			Public.conn.Open();
+			SqlCommand sc = new SqlCommand("delete from ESST_MAS_Results where doUserID=@doUserID and doDateTime >= '"+GetServerTime().Date.ToString()+"' and doDateTime <= '"+GetServerTime().Date.ToString().Replace(" 0:00:00","")+" 23:59:59' and (itemClassID='002' or itemClassID='003')",Public.conn);
+			sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
+			sc.ExecuteNonQuery();
+
+			string v5Text = GetServerTime().Date.AddDays(1).ToString();
+			sc = new SqlCommand("delete from ESST_MAS_Results where doUserID=@doUserID and doDateTime >= '"+v5Text+"' and doDateTime <= '"+v5Text.Replace(" 0:00:00","")+" 23:59:59' and itemClassID='001'",Public.conn);
+			sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
+			sc.ExecuteNonQuery();
+
+			Public.conn.Close();
+			}
+			catch(Exception eee)
+			{
+				tag = eee.Message.ToString();
+			}
+			return tag;
+		}
+
+		public static DataSet Results(string startDate,string endDate,string itemClassID,string userID,string ipAddress)
+		{
+			return null;
+
+		}
+
+		public static bool UserIsRight(string userName,string pwd)
+		{
+			bool tag = true;
+
+			string dbinfo = Public.usersDbInfo;
+			string[] info = dbinfo.Split((@"|").ToCharArray());
+
+			SqlConnection conn = new SqlConnection(info[0].ToString());
+			SqlDataAdapter da = new SqlDataAdapter("select * from account where email=@userName and password=@pwd",conn);
+			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
+			da.SelectCommand.Parameters.AddWithValue("@pwd",pwd ?? "");
+			DataSet ds = new DataSet();
+			da.Fill(ds,"u");
+
+			if(ds.Tables.Count>0 && ds.Tables[0].Rows.Count>0)
+			{
+			}
+			else
+				tag = false;
+			conn.Close();
+			ds=null;
+			return tag;
+		}
+
+		public static string SaveUserIP(string userName,string userIP)
+		{
+			try
+			{
+				SqlDataAdapter da = new SqlDataAdapter("select * from ESST_MAS_Users where userName=@userName and userIP=@userIP",Public.conn);
+				da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
+				da.SelectCommand.Parameters.AddWithValue("@userIP",userIP ?? "");
+				DataSet ds = new DataSet();
+				da.Fill(ds);
+				if(ds.Tables.Count==1 && ds.Tables[0].Rows.Count==0)
+				{
+					Public.conn.Open();
+					SqlCommand sc = new SqlCommand("insert into ESST_MAS_Users (userName,userIP) values (@userName,@userIP)",Public.conn);
+					sc.Parameters.AddWithValue("@userName",userName ?? "");
+					sc.Parameters.AddWithValue("@userIP",userIP ?? "");
+					sc.ExecuteNonQuery();
+					Public.conn.Close();
+				}
+				ds = null;
+				da=null;
+				return "OK";
+			}
+			catch(Exception eee)
+			{
+				return eee.Message.ToString();
+			}
+		}
+
+		public static DataTable UsersForIP(string ip)
+		{
+			DataTable dt = null;
+			try
+			{
+				string sql = "select * from ESST_MAS_Users";
+				if(ip!=null)
+					sql = sql + " where userIP=@ip";
+				SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
+				if(ip!=null)
+					da.SelectCommand.Parameters.AddWithValue("@ip",ip);
+				DataSet ds = new DataSet();
+				da.Fill(ds,"users");
+				dt = ds.Tables[0].Copy();
+			}
+			catch(Exception eee)
+			{
+            
+			}
+			return dt;
+		}
+
+		public static string GetUserRealName(string userName)
+		{
+			string realname = "";
+			string dbinfo = Public.usersDbInfo;
+			string[] info = dbinfo.Split((@"|").ToCharArray());
+
+			SqlConnection conn = new SqlConnection(info[0].ToString());
+			SqlDataAdapter da = new SqlDataAdapter("select * from account where email=@userName",conn);
+			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
+			DataSet ds = new DataSet();
+			da.Fill(ds,"u");
+
+			if(ds.Tables.Count>0 && ds.Tables[0].Rows.Count>0)
+			{
+				realname = ds.Tables[0].Rows[0]["name"].ToString();
+			}
+			ds=null;
+			return realname;
+		}
+
+		public static DataSet GetAllUsers()
+		{
+			string dbinfo = Public.usersDbInfo;
+			string[] info = dbinfo.Split((@"|").ToCharArray());
+			SqlConnection conn = new SqlConnection(info[0].ToString());
+			conn.Open();
+			SqlDataAdapter da = new SqlDataAdapter(info[4].ToString(),conn);
+			DataSet ds = new DataSet();
+			da.Fill(ds,"u");
+			conn.Close();
+			return ds;
+		}
+
+		public static DateTime GetServerTime()
+		{
+			DateTime dt = DateTime.Now;
+			try
+			{
+				SqlDataAdapter da = new SqlDataAdapter("select GetDate() as ServerDate",Public.conn);
+				DataSet ds = new DataSet();
+				da.Fill(ds,"ServerDate");
+				dt = Convert.ToDateTime(ds.Tables[0].Rows[0][0].ToString());
+			}
+			catch(Exception eee)
+			{
+				return DateTime.Now;
+			}
+			return dt;
+		}
+
+		public static DataTable GetAlertTime()
+		{
+			DataTable dt = null;
+            
+			try
+			{
+				SqlDataAdapter da = new SqlDataAdapter("select startTime,endTime,isMod from ESST_AlertTime where itemID='001'",Public.conn);
+				DataSet ds = new DataSet();
+				da.Fill(ds,"ServerDate");
+				dt = ds.Tables[0].Copy();
+			}
+			catch(Exception eee)
+			{
+				return null;
+			}
+			return dt;
+		}
+
+		public static string UpdateAlertTime(string startTime,string endTime,string isMod)
+		{
+			string tag = "OK";
+			Public.conn.Open();
+			try
+			{
+				SqlCommand sc = new SqlCommand("update ESST_AlertTime set startTime=@startTime,endTime=@endTime,isMod=@isMod",Public.conn);
+				sc.Parameters.AddWithValue("@startTime",startTime ?? "");
+				sc.Parameters.AddWithValue("@endTime",endTime ?? "");
+				sc.Parameters.AddWithValue("@isMod",isMod ?? "");
+				sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static DataTable GetTodaySelected(string userID)
+		{
+			string v5Text = GetServerTime().Date.ToString().Replace(" 0:00:00","");
+			string v6Text = GetServerTime().Date.AddDays(1).ToString().Replace(" 0:00:00","");
+
+			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+v5Text+" 0:00:00' and doDateTime <= '"+v5Text+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+v6Text+" 0:00:00' and doDateTime <= '"+v6Text+" 23:59:59')";
+			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
+			da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
+			DataSet ds = new DataSet();
+			da.Fill(ds,"ServerDate");
+			return ds.Tables[0].Copy();
+		}
+
+		public static DataTable GetDaySelected(string userID,DateTime date)
+		{
+			string v5Text = date.Date.ToString().Replace(" 0:00:00","");
+			string v6Text = date.Date.AddDays(1).ToString().Replace(" 0:00:00","");
+
+			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+v5Text+" 0:00:00' and doDateTime <= '"+v5Text+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+v6Text+" 0:00:00' and doDateTime <= '"+v6Text+" 23:59:59')";
+			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
+			da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
+			DataSet ds = new DataSet();
+			da.Fill(ds,"ServerDate");
+			return ds.Tables[0].Copy();
+		}
+
+		public static DataSet GetSystemInfo()
+		{
+			string sql = "select * from ESST_SystemInfo";
+			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
+			DataSet ds = new DataSet();
+			da.Fill(ds,"si");
+			return ds;
+		}
+
+		public static string CheckUsersDBConn()
+		{
+			string tag = "OK";
+			try
+			{
+				string dbinfo = Public.usersDbInfo;
+				string[] info = dbinfo.Split((@"|").ToCharArray());
+
+				SqlConnection conn = new SqlConnection(info[0].ToString());
+				conn.Open();
+				conn.Close();
+			}
+			catch(Exception eee)
+			{
+				tag = eee.Message.ToString();
+			}
+			return tag;
+		}
+
+		public static DataSet UsersIPs(string userID,string userIP)
+		{
+			string sql = "select * from ESST_MAS_Users where autoID > 0";
+			if(userID!=null && userID!="")
+				sql = sql + " and userName = @userID";
+			if(userIP!=null && userIP!="")
+				sql = sql + " and userIP = @userIP";
+			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
+			if(userID!=null && userID!="")
+				da.SelectCommand.Parameters.AddWithValue("@userID",userID);
+			if(userIP!=null && userIP!="")
+				da.SelectCommand.Parameters.AddWithValue("@userIP",userIP);
+			DataSet ds = new DataSet();
+			da.Fill(ds,"USERs");
+			return ds;
+		}
+
+		public static string DelUserIp(string autoID)
+		{
+			string tag = "OK";
+			Public.conn.Open();
+			try
+			{
+				SqlCommand sc = new SqlCommand("delete from ESST_MAS_Users where autoID = @autoID",Public.conn);
+				sc.Parameters.AddWithValue("@autoID",autoID ?? "");
+				sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static string UpdateUserAdmin(string autoID,string isAdmin)
+		{
+			string tag = "OK";
+			Public.conn.Open();
+			try
+			{
+				SqlCommand sc = new SqlCommand("update ESST_MAS_Users set isAdmin=@isAdmin where autoID = @autoID",Public.conn);
+				sc.Parameters.AddWithValue("@isAdmin",isAdmin ?? "");
+				sc.Parameters.AddWithValue("@autoID",autoID ?? "");
+				sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static bool CheckUserIsAdmin(string userID)
+		{
+			bool isAdmin = false;
+			
+			SqlDataAdapter da = new SqlDataAdapter("select * from ESST_MAS_USERS where username=@userID and isAdmin=1",Public.conn);
+			da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
+			DataSet ds = new DataSet();
+			da.Fill(ds,"User");
+			if(ds.Tables[0].Rows.Count>0)
+				isAdmin = true;
+			ds=null;
+			return isAdmin;
+
+		}
+
+		public static string GetAdminRuleCode(string userID)
+		{
+			string ruleCode = null;
+			try
+			{
+				SqlDataAdapter da = new SqlDataAdapter("select * from ESST_RuleCodes where userName=@userID",Public.conn);
+				da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
+				DataSet ds = new DataSet();
+				da.Fill(ds,"User");
+				if(ds.Tables[0].Rows.Count>0)
+				{
+					ruleCode = ds.Tables[0].Rows[0]["ruleCodes"].ToString();
+					if(ruleCode=="")ruleCode = null;
+				}
+				ds=null;
+			}
+			catch(Exception eee)
+			{
+				throw new Exception("无法获取管理员权限代码，操作不能继续！\n\n系统异常信息为："+eee.Message.ToString());
+			}
+			return ruleCode;
+		}
+
+		public static string UpdateAdminRuleCode(string userName,string rcs)
+		{
+			string tag = "OK";
+			Public.conn.Open();
+			try
+			{
+				SqlCommand sc = new SqlCommand("delete from ESST_RuleCodes where userName = @userName",Public.conn);
+				sc.Parameters.AddWithValue("@userName",userName ?? "");
+				sc.ExecuteNonQuery();
+				
+				sc = new SqlCommand("insert into ESST_RuleCodes (userName,ruleCodes) values (@userName,@rcs)",Public.conn);
+				sc.Parameters.AddWithValue("@userName",userName ?? "");
+				sc.Parameters.AddWithValue("@rcs",rcs.Replace("'","'"));
+				sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static string DeleteAdminRuleCode(string userName)
+		{
+			string tag = "OK";
+			Public.conn.Open();
+			try
+			{
+				SqlCommand sc = new SqlCommand("delete from ESST_RuleCodes where userName = @userName",Public.conn);
+				sc.Parameters.AddWithValue("@userName",userName ?? "");
+				sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static string SaveEditLog(string doDate,string results,string userName,string doUserName)
+		{
+			string tag = "OK";
+			Public.conn.Open();
+			try
+			{
+				SqlCommand sc = new SqlCommand("insert into ESST_MAS_EditLog (doDate,results,userName,realName,doUserName,doRealName) values (@doDate,@results,@userName,@realName,@doUserName,@doRealName)",Public.conn);
+				sc.Parameters.AddWithValue("@doDate",doDate ?? "");
+				sc.Parameters.AddWithValue("@results",results ?? "");
+				sc.Parameters.AddWithValue("@userName",userName ?? "");
+				sc.Parameters.AddWithValue("@realName",GetUserRealName(userName));
+				sc.Parameters.AddWithValue("@doUserName",doUserName ?? "");
+				sc.Parameters.AddWithValue("@doRealName",GetUserRealName(doUserName));
+				sc.ExecuteNonQuery();
+			}
+			catch(Exception eee)
+			{
+				tag = eee.Message.ToString();
+			}
+			finally
+			{
+				Public.conn.Close();
+			}
+			return tag;
+		}
+
+		public static string[] GetLastEditLog(string userName,string doDate)
+		{
+			string[] tag = null;
+
+			SqlDataAdapter da = new SqlDataAdapter("select top 1 * from ESST_MAS_EditLog where userName = @userName and doDate > = @dayStart and doDate <= @dayEnd order by doDate desc",Public.conn);
+			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
+			da.SelectCommand.Parameters.AddWithValue("@dayStart",doDate+" 0:00:00");
+			da.SelectCommand.Parameters.AddWithValue("@dayEnd",doDate+" 23:59:59");
+			DataSet ds = new DataSet();
+			da.Fill(ds,"el");
+			if(ds.Tables[0].Rows.Count==1)
+			{
+				tag = new string[2];
+				tag[0]=ds.Tables[0].Rows[0]["doUserName"].ToString()+"("+ds.Tables[0].Rows[0]["doRealName"].ToString()+")";
+
+			}
+			return tag;
+		}
+	}
+}
