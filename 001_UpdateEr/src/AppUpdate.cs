@@ -61,7 +61,7 @@ namespace UpdateEr
 		private void loadFile(){
 		
 			string strLoandUrlStr = "";
-			string IP = "203.0.113.10";
+			string IP = System.Configuration.ConfigurationManager.AppSettings["UpdateServer"] ?? "203.0.113.10";
 			string host = "http://" + IP +"/AMS/ClientFiles/";
 			try
 			{
