@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using UpdateEr;
 
 namespace QUATEVIO
 {
