@@ -369,7 +369,7 @@ Public NotInheritable Class PublicDate
             strsc = strsc & "闰"
         End If
         Dim strValue As String = Nothing
-        PublicString.KhSubstr("初一,初二,初三,初四,初五,初六,初七,初八,初九,初十,十一,十二,十三,十四,十五,十六,十七,十八,十九,二十,廿一,廿二,廿三,廿四,廿五,廿六,廿七,廿八,廿九,三十", ",", strValue, cMonth)
+        PublicString.KhSubstr("正月,二月,三月,四月,五月,六月,七月,八月,九月,十月,冬月,腊月", ",", strValue, cMonth)
         strsc += strValue
         PublicString.KhSubstr("初一,初二,初三,初四,初五,初六,初七,初八,初九,初十,十一,十二,十三,十四,十五,十六,十七,十八,十九,二十,廿一,廿二,廿三,廿四,廿五,廿六,廿七,廿八,廿九,三十", ",", strValue, cDay)
         strsc += strValue
@@ -431,14 +431,14 @@ Public NotInheritable Class PublicDate
                                 "S03/08 妇女节," & _
                                 "S04/05 清明节," & _
                                 "S05/01 劳动节," & _
-                                "S05/WE 父亲节," & _
+                                "S05/W2 母亲节," & _
                                 "S06/01 儿童节," & _
-                                "S06/WF 母亲节," & _
+                                "S06/W3 父亲节," & _
                                 "S07/01 建党节," & _
                                 "S08/01 建军节," & _
                                 "S09/10 教师节," & _
                                 "S10/01 国庆节," & _
-                                "S12/26 圣诞节,"
+                                "S12/25 圣诞节,"
         '*****************************
         '阴历节日的月、日
         '*****************************

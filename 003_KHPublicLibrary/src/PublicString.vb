@@ -114,6 +114,7 @@ Public NotInheritable Class PublicString
         If Len(strSource) = 0 Or Len(strDelimiters) = 0 Or intCount < 0 Then strSubstr = "" : Return False
         '根据intCount计算lngStrA1
         lngStrA1 = CLng(IIf(intCount = 0, lngStrA1 + 1, intCount))
+        If strSource.IndexOf(strDelimiters) < 0 Then strSubstr = IIf(lngStrA1 = 1, strSource, "") : Return lngStrA1 = 1
         Dim intPtrStart As Integer = 0, intPtrEnd As Integer, intStr As Integer = 1
         For intCount3 As Integer = 1 To strSource.Length / strDelimiters.Length
             intPtrStart = strSource.IndexOf(strDelimiters, intPtrStart)
@@ -151,7 +152,7 @@ Public NotInheritable Class PublicString
     Public Function KhSubstrIndexA(ByVal strSource As String, ByVal strDelimiters As String, ByVal strSubstr As String) As Integer
         If Len(strSource) = 0 Or Len(strDelimiters) = 0 Or Len(strSubstr) = 0 Then Return -1
         Dim strSplit As String, intIndex As Integer = -1
-        For intCount As Integer = 1 To strSource.Length / 2
+        For intCount As Integer = 1 To strSource.Length + 1
             '按intCount次搜索子串strSplit
             If KhSubstrA(strSource, strDelimiters, strSplit, intCount) = False Then Exit For
             If strSplit = strSubstr Then intIndex = intCount : Exit For
@@ -304,7 +305,7 @@ Public NotInheritable Class PublicString
         If chrReplace = Nothing Then chrReplace = " "c
         Dim MatchCol As MatchCollection = Regex.Matches(strSource, strOld)
         For intCount As Integer = 0 To MatchCol.Count - 1
-            strSource = Regex.Replace(strSource, MatchCol(intCount).Value, New String(chrReplace, MatchCol(intCount).Value.Length))
+            strSource = strSource.Remove(MatchCol(intCount).Index, MatchCol(intCount).Length).Insert(MatchCol(intCount).Index, New String(chrReplace, MatchCol(intCount).Length))
         Next
         Return strSource
     End Function
@@ -458,7 +459,7 @@ Public NotInheritable Class PublicString
     '''</summary>
     Public Shared Function KHIsEmailAddress(ByVal strEmailAddress As String) As Boolean
         Dim szRegex As New StringBuilder()
-        szRegex.Append("^(?<person>([^<>()\[\]\\.,;:@""\x00-\x20\x7F]|\\.)+|(""""""([^\x0A\x0D""\\]|\\\\)+""""""))")
+        szRegex.Append("^(?<person>([^<>()\[\]\\.,;:@""\x00-\x20\x7F]|\\.)+(\.([^<>()\[\]\\.,;:@""\x00-\x20\x7F]|\\.)+)*|(""""""([^\x0A\x0D""\\]|\\\\)+""""""))")
         szRegex.Append("@(?<domain>(([a-z]|#\d+?)([a-z0-9]|#\d+?)*([a-z0-9]|#\d+?)\.)+([a-z]{2,4})")
         szRegex.Append("|((1??\d{1,2}|2[0-4]\d|25[0-5])\.){3}(1??\d{1,2}|2[0-4]\d|25[0-5]))$")
         Return Regex.IsMatch(strEmailAddress, szRegex.ToString())
@@ -587,7 +588,7 @@ Public NotInheritable Class PublicString
         Dim StrResult As Object = ""
 
         For intCount As Integer = intFieldStart To intFieldStart + intFieldLen - 1
-            If bytbuf(intCount) > 128 And intCount < intFieldStart + intFieldLen - 1 - 1 Then
+            If bytbuf(intCount) > 128 And intCount < intFieldStart + intFieldLen - 1 Then
                 StrValue = Chr(bytbuf(intCount) * 256 + bytbuf(intCount + 1) - 65536)
                 StrResult = StrResult + StrValue.Substring(0, 1)
                 intCount += 1
@@ -685,7 +686,7 @@ Public NotInheritable Class PublicString
                         blnZero = True
                     End If
                 Next
-                If Mid(strValue, Len(strValue) - 1, 1) = "0" Then strStrA += "整"
+                If Right(strValue, 1) = "0" Then strStrA += "整"
                 If decNumber < 0 Then strStrA = " 负" + strStrA
             End If
         End If

@@ -485,7 +485,7 @@ Public NotInheritable Class PublicSystem
                 ' whose title contains the base name. A delay of zero or less leaves the window
                 ' open. PostMessage does not wait for the window to close.
                 If intDelaySecord > 0 Then
-                    PublicDate.KHDelay(intDelaySecord)
+                    PublicDate.KHDelay(intDelaySecord * 1000)
                     lngTemp = KHFindWindowsText(strClassNameSub)
                     If lngTemp <> 0 Then
                         lngResult = PublicAPI.PostMessage(lngTemp, WM_CLOSE, 0, 0)
