@@ -785,6 +785,17 @@ Public NotInheritable Class PublicString
     End Function
 
     '''<summary>
+    ''' KHFormatString 返回的二维数组第2维中报表用到的列:行号,行高度,缩进,字符串长度,分段打印号
+    '''</summary>
+    Public Enum PrintColPageLine
+        PageNumber = 2      '行号
+        Height = 3          '行高度
+        BeginX = 4          '缩进
+        Width = 6           '字符串长度
+        WidthNumber = 7     '分段打印号
+    End Enum
+
+    '''<summary>
     ''' 过程功能: 格式化字符串为分段打印形式
     ''' 过程名称: KHFormatString
     ''' 参数说明: g            -- 用于计算的 Graphics 对象

@@ -510,7 +510,7 @@ Partial Public Class ReportDocument
         mySize.cy = intPaperHeight
         ' If no size has this name, a new form is added to the printer. The one-argument overload
         ' then runs to select it from a fresh size list.
-        pz1 = KHPublicLibrary.PublicSystem.KHAddNewPrintForm(Me.PrinterSettings.PrinterName, mySize, strPaperName)
+        pz1 = If(KHPublicLibrary.PublicSystem.KHAddNewPrintForm(Me.PrinterSettings.PrinterName, mySize, strPaperName) Is Nothing, Nothing, New Drawing.Printing.PaperSize(strPaperName, intPaperWith \ 254, intPaperHeight \ 254))
         If pz1 IsNot Nothing Then
             SetPaperName(strPaperName)
         End If
