@@ -43,3 +43,22 @@ if ! up 25; then
   setsid /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:25 -c aiosmtpd.handlers.Mailbox /tmp/smtp-maildir >/tmp/smtp.log 2>&1 &
   wait_up 25
 fi
+
+# SQL Server (QUATEVIO's DBConn): PostgreSQL behind the TDS stand-in stubs/sqlserver/sqlserver.py on 127.0.0.1:1433,
+# with the login and database that 006_QUATEVIO/src/System.Config names; the schema goes in through the stand-in.
+if ! up 5432; then
+  service postgresql start >/dev/null
+  wait_up 5432
+fi
+pg() { runuser -u postgres -- psql -qtA "$@"; }
+[[ $(pg -c "select 1 from pg_roles where rolname='messalert'") ]] || pg -c "create role messalert login password 'MessAlert#2026'"
+[[ $(pg -c "select 1 from pg_database where datname='MessAlert'") ]] || pg -c "create database \"MessAlert\" owner messalert encoding 'UTF8' template template0"
+if ! up 1433; then
+  setsid /usr/bin/python3 "$here/sqlserver/sqlserver.py" >/tmp/sqlserver.log 2>&1 &
+  wait_up 1433
+fi
+if [[ ! $(pg -d MessAlert -c "select to_regclass('esst_mas_results')") ]]; then
+  csharp -r:System.Data -e "var c = new System.Data.SqlClient.SqlConnection(\"Data Source=127.0.0.1;Initial Catalog=MessAlert;User Id=messalert;Password=MessAlert#2026\"); c.Open();
+    new System.Data.SqlClient.SqlCommand(System.IO.File.ReadAllText(\"$here/../006_QUATEVIO/src/MessAlert.sql\"), c).ExecuteNonQuery();" >/tmp/messalert-schema.log 2>&1
+  [[ $(pg -d MessAlert -c "select to_regclass('esst_mas_results')") ]] || { cat /tmp/messalert-schema.log >&2; exit 1; }
+fi
