@@ -188,12 +188,10 @@ class Session(socketserver.BaseRequestHandler):
 		return b
 
 	def send(self, data, size=4096):
-		out = b''
 		step = size - 8
 		chunks = [data[i:i + step] for i in range(0, len(data), step)] or [b'']
-		for n, c in enumerate(chunks):
-			out += struct.pack('>BBHHBB', REPLY, 1 if n == len(chunks) - 1 else 0, len(c) + 8, 0, (n + 1) % 256, 0) + c
-		self.request.sendall(out)
+		self.request.sendall(b''.join(struct.pack('>BBHHBB', REPLY, 1 if n == len(chunks) - 1 else 0, len(c) + 8, 0, (n + 1) % 256, 0) + c
+			for n, c in enumerate(chunks)))
 
 	def handle(self):
 		self.pg, self.size = None, 4096
@@ -268,8 +266,7 @@ class Session(socketserver.BaseRequestHandler):
 					out += b'\x81' + struct.pack('<H', len(types))
 					for c, (info, _) in zip(cur.description, types):
 						out += struct.pack('<IH', 0, 0x0001) + info + b_varchar(c.name)
-					for row in cur.fetchall():
-						out += b'\xd1' + b''.join(enc(v) for (_, enc), v in zip(types, row))
+					out += b''.join(b'\xd1' + b''.join(enc(v) for (_, enc), v in zip(types, row)) for row in cur.fetchall())
 				status = 0x10 if cur.rowcount >= 0 else 0
 				rows = max(cur.rowcount, 0)
 		except psycopg2.Error as e:
