@@ -243,7 +243,7 @@ Public Class DataGridPushPinColumn
     ByVal bounds As System.Drawing.Rectangle, ByVal source As System.Windows.Forms.CurrencyManager, _
     ByVal rowNum As Integer, _
     ByVal backBrush As System.Drawing.Brush, ByVal foreBrush As System.Drawing.Brush, _
-    ByVal alignToRight As Boolean)
+    ByVal alignToRight As Boolean) Implements IDataGridColumnConstraintEx.CellPaint
         ' Gives outside callers access to the protected seven-argument Paint.
         Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight)
     End Sub
@@ -277,7 +277,7 @@ Public Class DataGridPushPinColumn
     ''' </summary>
     Public Function CommitEdit(ByVal DataSource As CurrencyManager, _
     ByVal RowNum As Integer, ByVal Value As Boolean) As Boolean
-        Me.SetValue(DataSource, RowNum, CType(Value, Boolean))
+        CommitEdit = Me.SetValue(DataSource, RowNum, CType(Value, Boolean))
         Me.SavedY = -1
         Me.SavedX = -1
         Me.IsEditing = -1
@@ -332,7 +332,7 @@ End Sub
     ''' <summary>
     ''' Row being edited, or -1 for none.
     ''' </summary>
-    Private IsEditing As Integer
+    Private IsEditing As Integer = -1
 
 
 

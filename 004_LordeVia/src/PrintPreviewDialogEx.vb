@@ -1,0 +1,65 @@
+''' <summary>
+''' A print preview dialog with buttons of the caller's on its toolbar: their images come from
+''' AddedButtonsImageList, and a click on any of them raises AddedButtonsClick.
+''' </summary>
+Public Class PrintPreviewDialogEx
+    Inherits PrintPreviewDialog
+
+    Private m_AddedButtonsImageList As ImageList
+    Private m_AddedButtons As New ArrayList
+    Private WithEvents m_ToolBar As ToolBar
+
+    ''' <summary>
+    ''' Raised with the ToolBarButtonClickEventArgs of the added button that was clicked.
+    ''' </summary>
+    Public Event AddedButtonsClick As ToolBarButtonClickEventHandler
+
+    ''' <summary>
+    ''' The images that the ImageIndex of each added button points into. Set it before
+    ''' AddToolBarButtons.
+    ''' </summary>
+    Public Property AddedButtonsImageList() As ImageList
+        Get
+            Return m_AddedButtonsImageList
+        End Get
+        Set(ByVal Value As ImageList)
+            m_AddedButtonsImageList = Value
+        End Set
+    End Property
+
+    Public Sub AddToolBarButtons(ByVal buttons As ToolBarButton())
+        If m_ToolBar Is Nothing Then
+            For Each c As Control In Controls
+                If TypeOf c Is ToolBar Then m_ToolBar = CType(c, ToolBar)
+            Next
+        End If
+        ' The toolbar has one image list, the dialog's own: the added images go after its images,
+        ' and each added button's ImageIndex moves on by as many.
+        Dim offset As Integer = m_ToolBar.ImageList.Images.Count
+        If m_AddedButtonsImageList IsNot Nothing Then
+            For Each img As Image In m_AddedButtonsImageList.Images
+                m_ToolBar.ImageList.Images.Add(img)
+            Next
+        End If
+        For Each button As ToolBarButton In buttons
+            If button.ImageIndex >= 0 Then button.ImageIndex += offset
+            m_AddedButtons.Add(button)
+        Next
+        m_ToolBar.Buttons.AddRange(buttons)
+    End Sub
+
+    ''' <summary>
+    ''' While the dialog is open, draws the preview anew from Document; otherwise shows the dialog.
+    ''' </summary>
+    Public Shadows Sub Show()
+        If Visible Then
+            PrintPreviewControl.InvalidatePreview()
+        Else
+            MyBase.Show()
+        End If
+    End Sub
+
+    Private Sub m_ToolBar_ButtonClick(ByVal sender As Object, ByVal e As ToolBarButtonClickEventArgs) Handles m_ToolBar.ButtonClick
+        If m_AddedButtons.Contains(e.Button) Then RaiseEvent AddedButtonsClick(Me, e)
+    End Sub
+End Class
