@@ -84,6 +84,7 @@ Public Class ImageListEx
     ''' <param name="ImageObject">Ảnh kiểu System.IO.Stream</param>
     ''' <returns>Tên của ảnh trong exp: NoNameImage1, NoNameImage2,...NoNameImage100...</returns>
     Public Function Add(ByVal ImageObject As Stream) As String
+        ImgList.Images.Add(Image.FromStream(ImageObject))
         ImgCount += 1
         ' ReDim Preserve copies the whole array on each Add, so loading n images copies about n²/2
         ' names in total.
@@ -92,7 +93,6 @@ Public Class ImageListEx
         ' equal a name given explicitly, and lookups then return whichever of the two was added
         ' first.
         ImgName(ImgCount - 1) = "NoNameImage" & ImgCount.ToString()
-        ImgList.Images.Add(Image.FromStream(ImageObject))
         Return ImgName(ImgCount - 1)
     End Function
     ''' <summary>
@@ -103,10 +103,10 @@ Public Class ImageListEx
     ''' <returns>Số thứ tự trong Index</returns>
     Public Function Add(ByVal ImageObject As Stream, ByVal ImageName As String) As Integer
         ' Returns the zero-based index of the new image, e.g. 0 for the first Add.
+        ImgList.Images.Add(Image.FromStream(ImageObject))
         ImgCount += 1
         ReDim Preserve ImgName(ImgCount - 1)
         ImgName(ImgCount - 1) = ImageName
-        ImgList.Images.Add(Image.FromStream(ImageObject))
         Return ImgCount - 1
     End Function
     ''' <summary>
@@ -114,10 +114,10 @@ Public Class ImageListEx
     ''' </summary>
     ''' <returns>Tên của ảnh trong exp: NoNameImage1, NoNameImage2,...NoNameImage100...</returns>
     Public Function Add(ByVal ImageObject As Image) As String
+        ImgList.Images.Add(ImageObject)
         ImgCount += 1
         ReDim Preserve ImgName(ImgCount - 1)
         ImgName(ImgCount - 1) = "NoNameImage" & ImgCount.ToString()
-        ImgList.Images.Add(ImageObject)
         Return ImgName(ImgCount - 1)
     End Function
     ''' <summary>
@@ -126,10 +126,10 @@ Public Class ImageListEx
     ''' <param name="ImageName">Tên của ảnh</param>
     ''' <returns>Số thứ tự trong Index</returns>
     Public Function Add(ByVal ImageObject As Image, ByVal ImageName As String) As Integer
+        ImgList.Images.Add(ImageObject)
         ImgCount += 1
         ReDim Preserve ImgName(ImgCount - 1)
         ImgName(ImgCount - 1) = ImageName
-        ImgList.Images.Add(ImageObject)
         Return ImgCount - 1
     End Function
     ''' <summary>
@@ -138,10 +138,10 @@ Public Class ImageListEx
     ''' <param name="ImageFile">Đường dẫn của tập tin ảnh</param>
     ''' <returns>Tên của ảnh trong exp: NoNameImage1, NoNameImage2,...NoNameImage100...</returns>
     Public Function Add(ByVal ImageFile As String) As String
+        ImgList.Images.Add(Image.FromFile(ImageFile))
         ImgCount += 1
         ReDim Preserve ImgName(ImgCount - 1)
         ImgName(ImgCount - 1) = "NoNameImage" & ImgCount.ToString()
-        ImgList.Images.Add(Image.FromFile(ImageFile))
         Return ImgName(ImgCount - 1)
     End Function
     ''' <summary>
@@ -151,10 +151,10 @@ Public Class ImageListEx
     ''' <param name="ImageName">Tên của ảnh</param>
     ''' <returns>Số thứ tự trong Index</returns>
     Public Function Add(ByVal ImageFile As String, ByVal ImageName As String) As Integer
+        ImgList.Images.Add(Image.FromFile(ImageFile))
         ImgCount += 1
         ReDim Preserve ImgName(ImgCount - 1)
         ImgName(ImgCount - 1) = ImageName
-        ImgList.Images.Add(Image.FromFile(ImageFile))
         Return ImgCount - 1
     End Function
     ''' <summary>
@@ -163,10 +163,10 @@ Public Class ImageListEx
     ''' <param name="ImageByte">Mảng ảnh dữ liệu kiểu byte</param>
     ''' <returns>Tên của ảnh trong exp: NoNameImage1, NoNameImage2,...NoNameImage100...</returns>
     Public Function Add(ByVal ImageByte() As Byte) As String
+        ImgList.Images.Add(Image.FromStream(New MemoryStream(ImageByte)))
         ImgCount += 1
         ReDim Preserve ImgName(ImgCount - 1)
         ImgName(ImgCount - 1) = "NoNameImage" & ImgCount.ToString()
-        ImgList.Images.Add(Image.FromStream(New MemoryStream(ImageByte)))
         Return ImgName(ImgCount - 1)
     End Function
     ''' <summary>
@@ -176,10 +176,10 @@ Public Class ImageListEx
     ''' <param name="ImageName">Tên của ảnh</param>
     ''' <returns>Số thứ tự trong Index</returns>
     Public Function Add(ByVal ImageByte As Byte(), ByVal ImageName As String) As Integer
+        ImgList.Images.Add(Image.FromStream(New MemoryStream(ImageByte)))
         ImgCount += 1
         ReDim Preserve ImgName(ImgCount - 1)
         ImgName(ImgCount - 1) = ImageName
-        ImgList.Images.Add(Image.FromStream(New MemoryStream(ImageByte)))
         Return ImgCount - 1
     End Function
 End Class

@@ -272,17 +272,17 @@ Public Class DataGridComboBoxColumn
     Protected Overrides Function GetPreferredHeight(ByVal g As Graphics, ByVal Value As Object) As Integer
         Debug.WriteLine("GetPreferredHeight()")
 
-        Dim i As Integer = 0
+        Dim i As Integer = -1
         Dim numLines As Integer = 0
         Dim sText As String
 
         sText = GetText(Value)
 
-        While i <> -1
-            i = sText.IndexOf("r\n", i + 1)
+        Do
+            i = sText.IndexOf(vbCrLf, i + 1)
             numLines += 1
-        End While
-
+        Loop While i <> -1
+        Return Math.Max(GetMinimumHeight(), numLines * DataGridTableStyle.DataGrid.Font.Height)
     End Function
 
     Protected Overrides Function GetPreferredSize(ByVal g As Graphics, ByVal Value As Object) As Size
