@@ -159,7 +159,10 @@ Public Class PictureBoxEx
         ' below change that size.
         Me.PictureBox2.SizeMode = PictureBoxSizeMode.AutoSize
         Me.PictureBox2.Image = Pic
+        ' Mono puts the earlier size back when AutoSize ends, so the image's size is kept by hand.
+        Dim imageSize As Size = Me.PictureBox2.Size
         Me.PictureBox2.SizeMode = PictureBoxSizeMode.Normal
+        Me.PictureBox2.Size = imageSize
 
         ' The image is shrunk only if it exceeds the outer box less a 2-pixel margin on each side.
         ' Smaller images stay at their natural size and are only centred.
@@ -235,7 +238,7 @@ Public Class PictureBoxEx
     ''' </summary>
     Private Sub MenuItem7_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem7.Click
         Dim iData As System.Windows.Forms.IDataObject = System.Windows.Forms.Clipboard.GetDataObject()
-        Me.AutoAlignImage(CType(iData.GetData(System.Windows.Forms.DataFormats.Bitmap), System.Drawing.Image))
+        Me.AutoAlignImage(CType(iData.GetData(GetType(System.Drawing.Bitmap)), System.Drawing.Image))
         RaiseEvent ImageChange(Me, Me.PictureBox2.Image)
     End Sub
 
@@ -244,7 +247,7 @@ Public Class PictureBoxEx
     ''' </summary>
     Private Sub MenuItem8_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem8.Click
         ' True keeps the picture on the clipboard after the application exits.
-        System.Windows.Forms.Clipboard.SetDataObject(Me.PictureBox2.Image, True)
+        System.Windows.Forms.Clipboard.SetDataObject(New System.Windows.Forms.DataObject(Me.PictureBox2.Image), True)
     End Sub
 
 
@@ -263,7 +266,7 @@ Public Class PictureBoxEx
         ' right-click.
         Dim iData As System.Windows.Forms.IDataObject = System.Windows.Forms.Clipboard.GetDataObject()
         '如果含有Bitmap格式的，则说明可以粘贴
-        If iData.GetDataPresent(System.Windows.Forms.DataFormats.Bitmap) And Me._EditMode Then
+        If iData IsNot Nothing AndAlso iData.GetDataPresent(GetType(System.Drawing.Bitmap)) And Me._EditMode Then
             Me.MenuItem7.Enabled = True
         Else
             Me.MenuItem7.Enabled = False
