@@ -39,7 +39,7 @@ fi
 
 # A mail server (DataSetExport.SendEMail): aiosmtpd on 127.0.0.1:25, keeping each message in a maildir.
 if ! up 25; then
-  mkdir -p /tmp/smtp-maildir
+  mkdir -p /tmp/smtp-maildir/cur /tmp/smtp-maildir/new /tmp/smtp-maildir/tmp
   setsid /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:25 -c aiosmtpd.handlers.Mailbox /tmp/smtp-maildir >/tmp/smtp.log 2>&1 &
   wait_up 25
 fi
