@@ -1,0 +1,77 @@
+Imports System.Drawing.Printing
+
+''' <summary>
+''' PrintPreviewDialogEx as ReportDocument builds it: four images, five added buttons (one a
+''' separator), one handler for all of them, and RePreview's Document and Show while it is open.
+''' </summary>
+Public Class PrintPreviewDialogExTests
+    Private m_Pages As Integer
+
+    Private Sub PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        m_Pages += 1
+        e.Graphics.DrawString("第" & m_Pages & "页", SystemFonts.DefaultFont, Brushes.Black, 50, 50)
+    End Sub
+
+    Private Shared ReadOnly ImageColours As Color() = {Color.Red, Color.Lime, Color.Blue, Color.Yellow}
+
+    Private Shared Function NewDialog(ByVal buttons As ToolBarButton()) As PrintPreviewDialogEx
+        Dim images As New ImageList()
+        For Each colour As Color In ImageColours
+            Dim bmp As New Bitmap(16, 16)
+            Graphics.FromImage(bmp).Clear(colour)
+            images.Images.Add(bmp)
+        Next
+        Dim tips As String() = {"页面设置", "项目设置", "过滤条件", Nothing, "输出到文件"}
+        Dim indexes As Integer() = {0, 1, 2, -1, 3}
+        For i As Integer = 0 To 4
+            buttons(i) = New ToolBarButton()
+            If tips(i) Is Nothing Then
+                buttons(i).Style = ToolBarButtonStyle.Separator
+            Else
+                buttons(i).ImageIndex = indexes(i)
+                buttons(i).ToolTipText = tips(i)
+            End If
+        Next
+        Dim dlg As New PrintPreviewDialogEx()
+        dlg.AddedButtonsImageList = images
+        dlg.AddToolBarButtons(buttons)
+        Return dlg
+    End Function
+
+    <Fact>
+    Public Sub Preview_shows_the_added_buttons_raises_AddedButtonsClick_and_draws_anew_on_Show()
+        Dim buttons(4) As ToolBarButton
+        Dim dlg As PrintPreviewDialogEx = NewDialog(buttons)
+        Dim clicked As New List(Of String)
+        AddHandler dlg.AddedButtonsClick, Sub(sender As Object, e As ToolBarButtonClickEventArgs) clicked.Add(e.Button.ToolTipText)
+        Dim doc As New PrintDocument()
+        AddHandler doc.PrintPage, AddressOf PrintPage
+        dlg.Document = doc
+        Dim pagesBefore As Integer = -1
+        Dim driver As New DialogDriver(
+            Sub(f As Form)
+                Dim bar As ToolBar = CType(FindControl(f, Function(c) TypeOf c Is ToolBar), ToolBar)
+                Dim last As ToolBarButton = buttons(4)
+                Assert.Same(bar, last.Parent)
+                Assert.Equal(Color.Yellow.ToArgb(), CType(bar.ImageList.Images(last.ImageIndex), Bitmap).GetPixel(8, 8).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), CType(bar.ImageList.Images(buttons(0).ImageIndex), Bitmap).GetPixel(8, 8).ToArgb())
+                Assert.Equal(-1, buttons(3).ImageIndex)
+                ' The dialog's own buttons raise nothing.
+                CallProtected(bar, GetType(ToolBar), "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(0)))
+                CallProtected(bar, GetType(ToolBar), "OnButtonClick", New ToolBarButtonClickEventArgs(last))
+                Application.DoEvents()
+                pagesBefore = m_Pages
+                ' ReportDocument.RePreview:
+                dlg.Document = doc
+                dlg.Show()
+                Application.DoEvents()
+                dlg.Close()
+            End Sub)
+        dlg.ShowDialog()
+        driver.Check()
+        Assert.Equal(New String() {"输出到文件"}, clicked.ToArray())
+        Assert.Equal(1, pagesBefore)
+        Assert.Equal(2, m_Pages)
+        dlg.Dispose()
+    End Sub
+End Class
