@@ -1,3 +1,5 @@
+Imports System.Drawing.Printing
+
 ' Forms under Xvfb share one display and Application.OpenForms: this project's tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -37,10 +39,10 @@ Friend Module DialogTestHelpers
     End Sub
 
     ''' <summary>
-    ''' Lets the message loop run until cond holds, at most ten seconds.
+    ''' Lets the message loop run until cond holds, at most the seconds given.
     ''' </summary>
-    Friend Function WaitFor(ByVal cond As Func(Of Boolean)) As Boolean
-        Dim until As Date = Now.AddSeconds(10)
+    Friend Function WaitFor(ByVal cond As Func(Of Boolean), Optional ByVal seconds As Integer = 10) As Boolean
+        Dim until As Date = Now.AddSeconds(seconds)
         Do Until cond() OrElse Now > until
             Application.DoEvents()
             Threading.Thread.Sleep(20)
@@ -116,18 +118,26 @@ Friend Class Preview
     End Sub
 
     ''' <summary>
+    ''' The pages the preview shows now (Mono's PrintPreviewControl keeps them in page_infos).
+    ''' </summary>
+    Public Function Pages() As PreviewPageInfo()
+        Dim control As PrintPreviewControl = CType(Form, PrintPreviewDialog).PrintPreviewControl
+        Return CType(GetType(PrintPreviewControl).GetField("page_infos", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(control), PreviewPageInfo())
+    End Function
+
+    ''' <summary>
     ''' Presses the toolbar button whose ToolTipText is tip, as the toolbar raises a click
     ''' (ToolBar.OnButtonClick), so PrintPreviewDialogEx hands it to ReportDocument; dialog answers
-    ''' the dialog that opens. Returns whether the preview was drawn anew afterwards.
+    ''' the dialog that opens. Returns whether the preview was drawn anew within the seconds given.
     ''' </summary>
-    Public Function Press(ByVal tip As String, ByVal dialog As Action(Of Form)) As Boolean
+    Public Function Press(ByVal tip As String, ByVal dialog As Action(Of Form), Optional ByVal seconds As Integer = 10) As Boolean
         Dim bar As ToolBar = Form.Controls.OfType(Of ToolBar)().Single()
         Dim button As ToolBarButton = bar.Buttons.Cast(Of ToolBarButton)().Single(Function(b) b.ToolTipText = tip)
         Dim before As Integer = Prints
         Dim opened As New Answer(dialog)
         GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(bar, New Object() {New ToolBarButtonClickEventArgs(button)})
         opened.Check()
-        Return WaitFor(Function() Prints > before)
+        Return WaitFor(Function() Prints > before, seconds)
     End Function
 End Class
 
