@@ -259,9 +259,14 @@ Partial Public Class ReportDocument
         '2007-11-15:真实结果集
         Dim strFieldValue As String
         ' Each flag is cleared before its setup runs, so setup happens once per change.
+        ' Mended as OnBeginPrint does it: a new table is also laid out again, and a layout run
+        ' again starts from the detail rows, where it added its total rows a second time.
         If IsTableChange = True Then
             IsTableChange = False
+            IsPaperChange = True
             Call PrintSetupTable()
+        ElseIf IsPaperChange AndAlso mPageTable IsNot Nothing Then
+            mPageTable = TableDataHelper.KHTableCopy(mPageTable, Nothing, "C合计性质='0明细项' OR C合计性质='1统计项'", "B排序项目,C合计性质", Nothing, Nothing)
         End If
         If IsPaperChange Then
             IsPaperChange = False

@@ -384,7 +384,9 @@ Partial Public Class ReportDocument
                 End If
                 intRowHeight += Me.mRowHeightGrid
                 '打印表格行列  
-                For iGridRow = 0 To Me.GridPrintRows - 4
+                ' Mended: the bound was GridPrintRows - 4, which left the last two rows of each
+                ' page's block (and the 总计 row moved there) undrawn.
+                For iGridRow = 0 To Me.GridPrintRows - 2
                     ' Each page owns a block of GridPrintRows - 1 table rows. Example:
                     ' GridPrintRows 20 puts page 2 (zero-based) at row 38.
                     Me.GridRowCurrent = Me.PageNumberCurrent * (Me.GridPrintRows - 1) + iGridRow

@@ -160,7 +160,9 @@ Partial Public Class ReportDocument
             Do While True
                 index0 = mGridSelectStyle.IndexOf("NewFieldCode=", index0)
                 If index0 >= 0 Then
-                    KhSubstr(mGridSelectStyle.Substring(index0), ",", mStr01)
+                    ' Mended: the count 1 was missing, so KhSubstr returned the "next" item of its
+                    ' process-wide counter instead of the first.
+                    KhSubstr(mGridSelectStyle.Substring(index0), ",", mStr01, 1)
                     mStr01 = mStr01.Substring(Len("NewFieldCode="))
                     ' A computed column is created only when it is also in the print field list.
                     ' Other NewFieldCode entries are ignored.
@@ -482,7 +484,8 @@ Partial Public Class ReportDocument
                                         strNewCol = mStr01
                                     Else
                                         intPos = strAll.IndexOf("," & mStr01)
-                                        KhSubstr(strAll.Substring(intPos + 1), ",", strNewCol)
+                                        ' Mended: the count 1 was missing (see the NewFieldCode step).
+                                        KhSubstr(strAll.Substring(intPos + 1), ",", strNewCol, 1)
                                     End If
 
                                     .Rows(iRow).Item(strNewCol) = .Rows(iRow).Item(GridRowToColFieldA(iCol + 1))
