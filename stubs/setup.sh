@@ -17,6 +17,9 @@ if ! locale -a 2>/dev/null | grep -qi '^zh_CN.utf8$'; then
   locale-gen >/dev/null
 fi
 
+# Mono's file dialogs may open on the desktop folder (the last folder they remember); without one they stop on an error box.
+mkdir -p "$HOME/Desktop"
+
 up() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 wait_up() { for _ in $(seq 50); do up "$1" && return 0; sleep 0.2; done; echo "port $1 did not open" >&2; return 1; }
 
