@@ -12,6 +12,7 @@ namespace QUATEVIO
 	public class MainForm : System.Windows.Forms.Form
 	{
 		private System.Windows.Forms.DataGrid dataGrid1;
+		private System.Windows.Forms.Button buttonPreview;
 
 		public MainForm()
 		{
@@ -19,7 +20,12 @@ namespace QUATEVIO
 			this.dataGrid1.Dock = System.Windows.Forms.DockStyle.Fill;
 			this.dataGrid1.ReadOnly = true;
 			this.ClientSize = new System.Drawing.Size(640, 400);
+			this.buttonPreview = new System.Windows.Forms.Button();
+			this.buttonPreview.Dock = System.Windows.Forms.DockStyle.Bottom;
+			this.buttonPreview.Text = "打印预览";
+			this.buttonPreview.Click += new System.EventHandler(this.buttonPreview_Click);
 			this.Controls.Add(this.dataGrid1);
+			this.Controls.Add(this.buttonPreview);
 			this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
 			this.Text = Public.systemName;
 			this.Load += new System.EventHandler(this.MainForm_Load);
@@ -31,6 +37,12 @@ namespace QUATEVIO
 			DataTable dt = DBConn.TodayItem(day+" 0:00:00",day+" 23:59:59");
 			Public.SizeColumnsToContent(dataGrid1,-1,dt,null);
 			dataGrid1.DataSource = dt;
+		}
+
+		//预览当天的就餐记录
+		private void buttonPreview_Click(object sender, System.EventArgs e)
+		{
+			new ReportLibrary.ReportDocument((DataTable)dataGrid1.DataSource).PrintPreview();
 		}
 	}
 }
