@@ -193,21 +193,25 @@ Public Class ReportDocumentJobTests
         Dim started As Date = Date.Now.AddSeconds(-1)
         Assert.Empty(MessagesDuring(AddressOf rd.Print))
 
-        ' cups-pdf writes the PDF into the job owner's ~/PDF.
+        ' cups-pdf writes the PDF into the job owner's ~/PDF: a new one of the report's two pages
+        ' (pdfinfo, of poppler-utils, comes with CUPS).
         Dim pdf As String = Nothing
         For i As Integer = 1 To 100
-            If Directory.Exists(folder) Then pdf = Directory.GetFiles(folder, "*.pdf").FirstOrDefault(Function(file) IO.File.GetLastWriteTime(file) >= started)
+            If Directory.Exists(folder) Then pdf = Directory.GetFiles(folder, "*.pdf").FirstOrDefault(Function(file) IO.File.GetLastWriteTime(file) >= started AndAlso Text.RegularExpressions.Regex.IsMatch(PdfInfo(file), "Pages:\s+2\n"))
             If pdf IsNot Nothing Then Exit For
             Threading.Thread.Sleep(200)
         Next
         Assert.NotNull(pdf)
-        Threading.Thread.Sleep(500)
         Assert.StartsWith("%PDF", IO.File.ReadAllText(pdf).Substring(0, 4))
-        Dim info As Process = Process.Start(New ProcessStartInfo("pdfinfo", """" & pdf & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim text As String = info.StandardOutput.ReadToEnd()
-        info.WaitForExit()
-        Assert.Matches("Pages:\s+2\s", text)
     End Sub
+
+    Private Shared Function PdfInfo(ByVal file As String) As String
+        Using info As Process = Process.Start(New ProcessStartInfo("pdfinfo", """" & file & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim text As String = info.StandardOutput.ReadToEnd()
+            info.WaitForExit()
+            Return text
+        End Using
+    End Function
 
     <Fact>
     Public Sub Output_to_file_writes_htm_xml_a_jpg_a_sheet_and_the_htm_of_an_eml()
