@@ -709,8 +709,6 @@ Partial Public Class ReportDocument
                 Dim tstr1 As String = PDPropertys
                 PutPDPropertys("GridIsSumTotal", Value.ToString, tstr1)
                 PDPropertys = tstr1
-                ' The page-end subtotal switch raises IsTableChange, while GridIsPageTotal below
-                ' raises IsPaperChange.
                 IsTableChange = True
             End If
         End Set
@@ -726,7 +724,9 @@ Partial Public Class ReportDocument
                 Dim tstr1 As String = PDPropertys
                 PutPDPropertys("GridIsPageTotal", Value.ToString, tstr1)
                 PDPropertys = tstr1
-                IsPaperChange = True
+                ' Mended: raised IsPaperChange only, though the table phase reads it (the grand
+                ' total level), so turning it on after a layout dropped the last subtotal row.
+                IsTableChange = True
             End If
         End Set
     End Property

@@ -97,6 +97,25 @@ Public Class ReportDocumentRuleTests
     End Sub
 
     <Fact>
+    Public Sub Page_totals_turned_on_after_a_layout_give_what_a_new_report_gives()
+        Dim reports As New List(Of ReportDocument)
+        For Each pageTotal As Boolean In {False, True}
+            Dim rd As ReportDocument = StaffReport(StaffTable(6))
+            rd.GridTotalFields = "金额"
+            rd.GridSortFields = "部门"
+            rd.GridSumFields = "部门"
+            rd.GridIsSumTotal = False
+            rd.GridIsPageTotal = pageTotal
+            reports.Add(rd)
+        Next
+        reports(0).GetReportTable()
+        reports(0).GridIsPageTotal = True
+        Dim rows As Func(Of ReportDocument, String()) = Function(rd) rd.GetReportTable().Rows.Cast(Of DataRow)().Select(Function(r) r("Dept").ToString() & "|" & CDec(r("Amount")).ToString("0.0")).ToArray()
+        Assert.Equal({"小计|157.5", "小计|63.0"}, rows(reports(1)).Where(Function(r) r.StartsWith("小计")))
+        Assert.Equal(rows(reports(1)), rows(reports(0)))
+    End Sub
+
+    <Fact>
     Public Sub An_empty_table_previews_one_page_of_blank_rows()
         Dim rd As ReportDocument = StaffReport(StaffTable(0))
         Dim pages As List(Of Page) = PreviewPages(rd)
