@@ -80,7 +80,7 @@ namespace UpdateEr
 			{
 				MessageBox.Show("升级检查时遇到错误，请关闭窗口重试。\n\n错误信息：" + exp.Message.ToString());
 				Process p=new Process();
-				p.StartInfo.FileName=Application.StartupPath+"\\QUATEVIO.exe";
+				p.StartInfo.FileName=Path.Combine(Application.StartupPath,"QUATEVIO.exe");
 				p.Start();
 				Application.Exit();
 				return;
@@ -105,7 +105,7 @@ namespace UpdateEr
 					}
 				}
 				Process p=new Process();
-				p.StartInfo.FileName=Application.StartupPath+"\\QUATEVIO.exe";
+				p.StartInfo.FileName=Path.Combine(Application.StartupPath,"QUATEVIO.exe");
 				p.Start();
 
 			}catch(Exception exp){

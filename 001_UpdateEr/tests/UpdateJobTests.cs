@@ -47,10 +47,12 @@ namespace UpdateEr.Tests
 			int port = FreePort();
 			File.WriteAllText(Path.Combine(program, "UpdateEr.exe.config"), File.ReadAllText(Path.Combine(bin, "UpdateEr.exe.config"))
 				.Replace("127.0.0.1:8088", "127.0.0.1:" + port));
-			// QUATEVIO.exe stands for the real program: it only notes that it was started.
+			// QUATEVIO.exe stands for the real program: it only notes the folder it runs from.
 			string started = Path.Combine(root, "started");
-			File.WriteAllText(Path.Combine(program, "QUATEVIO.exe"), "#!/bin/sh\ntouch '" + started + "'\n");
-			Start("chmod", "+x QUATEVIO.exe", program).WaitForExit();
+			var compiled = new Microsoft.CSharp.CSharpCodeProvider().CompileAssemblyFromSource(
+				new System.CodeDom.Compiler.CompilerParameters { GenerateExecutable = true, OutputAssembly = Path.Combine(program, "QUATEVIO.exe") },
+				"class Q { static void Main() { System.IO.File.WriteAllText(@\"" + started + "\", System.AppDomain.CurrentDomain.BaseDirectory); } }");
+			Assert.False(compiled.Errors.HasErrors);
 
 			var web = Start("python3", "-m http.server " + port + " --bind 127.0.0.1", server);
 			try
@@ -67,6 +69,8 @@ namespace UpdateEr.Tests
 				for (int i = 0; i < 50 && !File.Exists(started); i++)
 					Thread.Sleep(100);
 				Assert.True(File.Exists(started), "QUATEVIO.exe was not started");
+				// From its own folder, so that it finds its libraries beside it.
+				Assert.Equal(program, File.ReadAllText(started).TrimEnd('/'));
 			}
 			finally
 			{
