@@ -66,7 +66,14 @@ Public Class DataGridEx
         ' begins; scrolled sideways, column 0 may begin further left, the headers never do.
         Dim first As Integer = VertScrollBar.Value
         For row As Integer = first To Math.Min(first + VisibleRowCount + 1, ListManager.Count) - 1
-            Dim cell As Rectangle = GetCellBounds(row, 0)
+            Dim cell As Rectangle
+            ' Mono paints at once when the list changes under an open edit box, before the grid
+            ' has rows for the new items: those are numbered on the paint that follows.
+            Try
+                cell = GetCellBounds(row, 0)
+            Catch ex As IndexOutOfRangeException
+                Exit For
+            End Try
             Dim header As New Rectangle(Math.Max(0, cell.X - RowHeaderWidth), cell.Y, RowHeaderWidth - 1, cell.Height)
             e.Graphics.DrawString((row + 1).ToString(), Font, brush, header, format)
         Next
