@@ -81,7 +81,7 @@ Partial Public Class FrmReportField
     ''' Shared drop-down handler for the check combos. The sender's Name picks the filter that
     ''' decides which fields are offered.
     ''' </summary>
-    Private Sub chcGridTotalFields_DropDownShown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chcGridTotalFields_DropDownShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles chcGridTotalFields.DropDownShown, chcGridChineseField.DropDownShown, chcGridSortFields.DropDownShown, chcGridStatisticsFields.DropDownShown, chcGridSumFields.DropDownShown, chcGridPaginationFields.DropDownShown, chcGridRowToColFields.DropDownShown
         '本列类型不等于Byte[] and 列来源为空
         Dim strFilter As String
         Dim chcG As KHCSharpLibrary.Combos.CheckCombo
@@ -203,14 +203,14 @@ Partial Public Class FrmReportField
     ''' Normalises the value. For example, " A, B=, C" trims to "A, B=, C", then becomes "A,B=,C",
     ''' then "A,B=C".
     ''' </summary>
-    Private Sub chcGridTotalFields_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chcGridTotalFields_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chcGridTotalFields.ValueChanged, chcGridChineseField.ValueChanged, chcGridSortFields.ValueChanged, chcGridStatisticsFields.ValueChanged, chcGridSumFields.ValueChanged, chcGridPaginationFields.ValueChanged, chcGridRowToColFields.ValueChanged
         Dim chc As KHCSharpLibrary.Combos.CheckCombo
         chc = sender
         chc.Value = chc.Value.Trim
         chc.Value = chc.Value.Replace(", ", ",")
         chc.Value = chc.Value.Replace("=,", "=")
     End Sub
-    Private Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
         '新增按钮，检查页签和焦点
         Dim Row As DataRow
         If TabSelect.SelectedIndex = GetTabIndex("Header") Then

@@ -6,7 +6,7 @@ Partial Public Class FrmReportField
     ''' <summary>
     ''' Apply runs the same check and PDApply as OK, then redraws the preview.
     ''' </summary>
-    Private Sub CmdAppply_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CmdAppply_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdAppply.Click
         If InputCheck() Then
             Me.PDApply()
             Me.DialogResult = DialogResult.OK
@@ -14,14 +14,14 @@ Partial Public Class FrmReportField
         End If
     End Sub
 
-    Private Sub CmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdCancel.Click
         Me.DialogResult = DialogResult.Cancel
         ' tabObject is disposed on both the Cancel path and the OK path before the form closes.
         tabObject.Dispose()
         Me.Close()
     End Sub
 
-    Private Sub cmdCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCheck.Click
         ' The check runs only on the Field tab, and no message is shown here when it fails.
         If Me.TabSelect.SelectedIndex = Me.GetTabIndex("Field") Then
             If Me.InputCheck Then
@@ -30,7 +30,7 @@ Partial Public Class FrmReportField
         End If
     End Sub
 
-    Private Sub CmdDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CmdDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdDel.Click
         If Me.TabSelect.SelectedIndex = Me.GetTabIndex("Header") AndAlso Me.tabHeader.DefaultView.Count > 0 Then
             tabHeader.DefaultView.Item(Me.grdHeader.CurrentRowIndex).Row.Delete()
         ElseIf Me.TabSelect.SelectedIndex = Me.GetTabIndex("Field") AndAlso Me.tabField.DefaultView.Count > 0 Then
@@ -72,7 +72,7 @@ Partial Public Class FrmReportField
 
     End Sub
 
-    Private Sub cmdDown_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmdDown_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdDown.Click
         Dim rowTemp As DataRow
         If (Me.TabSelect.SelectedIndex = Me.GetTabIndex("Header")) And (Me.grdHeader.CurrentRowIndex >= 0) And (Me.grdHeader.CurrentRowIndex < Me.tabHeader.Rows.Count - 1) Then
             Dim intTemp As Integer = Me.grdHeader.CurrentRowIndex
@@ -185,14 +185,14 @@ Partial Public Class FrmReportField
 
     End Sub
 
-    Private Sub cmdNewField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdNewField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNewField.Click
         If Me.TabSelect.SelectedIndex = Me.GetTabIndex("Field") And Me.blnNewField Then
             Me.cmdNewField.Enabled = False
             Me.blnNewField = False
         End If
     End Sub
 
-    Private Sub cmdOk_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmdOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdOk.Click
         Dim blnAutoAddParameter As Boolean = False
         ' When the check fails, the dialog stays open and nothing is applied.
         If Not Me.InputCheck Then Exit Sub
@@ -241,7 +241,7 @@ Partial Public Class FrmReportField
         Me.Close()
     End Sub
 
-    Private Sub cmdUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUp.Click
         Dim rowTemp As DataRow
         If (Me.TabSelect.SelectedIndex = Me.GetTabIndex("Header")) AndAlso (Me.grdHeader.CurrentRowIndex > 0) AndAlso (Me.grdHeader.CurrentRowIndex <= Me.tabHeader.Rows.Count - 1) Then
             Dim intTemp As Integer = Me.grdHeader.CurrentRowIndex

@@ -369,6 +369,7 @@ Partial Public Class FrmReportField
 
             '--- 字体
             dgcBtnTxt = New DataGridTextBoxButtonColumn
+            AddHandler dgcBtnTxt.Button_Click, AddressOf grdHeader_FontCellClick
             dgcBtnTxt.MappingName = "HeaderFont"
             dgcBtnTxt.HeaderText = "字体"
             dgcBtnTxt.Width = 80

@@ -268,7 +268,7 @@ Partial Public Class FrmReportField
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub TabSelect_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TabSelect_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabSelect.SelectedIndexChanged
 
         ' On the Field tab, combo values are held as field codes. On every other tab they are
         ' converted back to names.

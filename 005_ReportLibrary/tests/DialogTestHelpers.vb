@@ -14,8 +14,12 @@ Friend Module DialogTestHelpers
         Return CType(found(0), T)
     End Function
 
+    ''' <summary>
+    ''' Clicks a button, then lets the message loop run as it does between two clicks.
+    ''' </summary>
     Friend Sub Click(ByVal parent As Control, ByVal name As String)
         Ctl(Of Button)(parent, name).PerformClick()
+        Application.DoEvents()
     End Sub
 
     ''' <summary>
@@ -61,6 +65,34 @@ Friend Module DialogTestHelpers
             tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = name).Checked = True
         Next
     End Sub
+
+    ''' <summary>
+    ''' A cell of a grid, by the MappingName of its column, read or written through the grid.
+    ''' </summary>
+    Friend Property Cell(ByVal grid As DataGrid, ByVal row As Integer, ByVal column As String) As Object
+        Get
+            Return grid(row, ColumnOf(grid, column))
+        End Get
+        Set(ByVal value As Object)
+            ' A cell being edited would have its editor's old text written back when left: the
+            ' editor is moved off it first, as a click on the next cell does.
+            Dim col As Integer = ColumnOf(grid, column)
+            If grid.CurrentCell.Equals(New DataGridCell(row, col)) Then grid.CurrentCell = New DataGridCell(row, If(col = 0, 1, 0))
+            grid(row, col) = value
+        End Set
+    End Property
+
+    Private Function ColumnOf(ByVal grid As DataGrid, ByVal column As String) As Integer
+        Return grid.TableStyles(0).GridColumnStyles.IndexOf(grid.TableStyles(0).GridColumnStyles(column))
+    End Function
+
+    ''' <summary>
+    ''' A column of a grid, top to bottom, as text.
+    ''' </summary>
+    Friend Function Column(ByVal grid As DataGrid, ByVal name As String) As String()
+        Dim rows As Integer = CType(grid.BindingContext(grid.DataSource, grid.DataMember), CurrencyManager).Count
+        Return Enumerable.Range(0, rows).Select(Function(r) Convert.ToString(Cell(grid, r, name))).ToArray()
+    End Function
 
     ''' <summary>
     ''' Meals of a week, 24 rows: 部门, 姓名 (String), 份数 (Int32), 金额 (Decimal), 日期 (DateTime),
@@ -143,8 +175,8 @@ End Class
 
 ''' <summary>
 ''' Answers the next form that opens: a timer on this thread, run by that form's modal loop, hands
-''' the first new form, visible on two ticks running, to the action. A failing action closes the
-''' form; Check rethrows.
+''' the first new form, visible on two ticks running, to the action. A failing action, or a modal
+''' form left open by it, closes the form; Check rethrows.
 ''' </summary>
 Friend Class Answer
     Private ReadOnly m_Before As New List(Of Form)
@@ -178,6 +210,7 @@ Friend Class Answer
                 Seen = f
                 Try
                     m_Action(f)
+                    If f.Visible AndAlso f.Modal AndAlso f.DialogResult = DialogResult.None Then Throw New Exception("it stayed open")
                 Catch ex As Exception
                     m_Failure = ex
                     f.Close()

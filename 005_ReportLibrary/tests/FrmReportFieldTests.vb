@@ -1,0 +1,182 @@
+Imports KHCSharpLibrary.Combos
+
+''' <summary>
+''' 项目设置: FrmReportField opened from the preview's toolbar lists the report's header and footer
+''' items, fields and row-to-column values; OK applies them to the report and the preview is drawn
+''' anew.
+''' </summary>
+Public Class FrmReportFieldTests
+    Private Const Tabs As String = "TabSelect"
+
+    Private Shared Function Grid(ByVal dlg As Form, ByVal name As String) As DataGrid
+        Return Ctl(Of DataGrid)(dlg, name)
+    End Function
+
+    ''' <summary>
+    ''' The row of the field grid that shows the field code.
+    ''' </summary>
+    Private Shared Function FieldRow(ByVal dlg As Form, ByVal code As String) As Integer
+        Return Array.IndexOf(Column(Grid(dlg, "grdField"), "FieldCode"), code)
+    End Function
+
+    ''' <summary>
+    ''' The headings of the columns the preview prints (GetReportTable names each by its caption).
+    ''' </summary>
+    Private Shared Function Headings(ByVal t As DataTable) As String()
+        Return t.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Print_items_from_the_toolbar_fields_captions_alignment_order_rows_duplicate_check_header_and_footer_OK_applies_Cancel_nothing()
+        Dim rd As ReportDocument = NewReport()
+        rd.HeaderFooterField = String.Join(ChrW(24), {"date", "打印日期", "2026/12/15", "user", "制表人", "张三"})
+        rd.PageHeader = "{[\v30][date]}"
+        Dim p As New Preview(rd)
+        Dim texts As New List(Of String)
+        Dim style As String = rd.GridSelectStyle
+        Dim headerFont As String = Nothing
+        p.Run(Sub()
+                  Assert.False(p.Press("项目设置",
+                      Sub(dlg)
+                          Cell(Grid(dlg, "grdField"), 3, "FieldNameAs") = "餐费"
+                          Click(dlg, "CmdCancel")
+                      End Sub, 1), "Cancel drew the preview anew")
+                  Assert.Equal(style, rd.GridSelectStyle)
+
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          ' Header and footer items: the report's one item is listed; two are added,
+                          ' the first filled in with the report's next own item; the last moved up
+                          ' and deleted; 制表人 moved to the footer; 打印日期 given a font by its …
+                          ' button.
+                          Dim items As DataGrid = Grid(dlg, "grdHeader")
+                          Assert.Equal(0, Ctl(Of TabControl)(dlg, Tabs).SelectedIndex)
+                          Assert.Equal({"[打印日期]"}, Column(items, "HeaderExpressions"))
+                          Click(dlg, "cmdAdd")
+                          Click(dlg, "cmdAdd")
+                          Assert.Equal({"[打印日期]", "[制表人]", "[+附加项]"}, Column(items, "HeaderExpressions"))
+                          Assert.Equal({"打印日期: 2026/12/15", "制表人: 张三", ""}, Column(items, "HeaderContent"))
+                          items.CurrentRowIndex = 2
+                          Click(dlg, "cmdUp")
+                          Assert.Equal({"[打印日期]", "[+附加项]", "[制表人]"}, Column(items, "HeaderExpressions"))
+                          Click(dlg, "CmdDel")
+                          Cell(items, 1, "HeaderPlace") = "页脚"
+                          ' The font column made current: the place is kept, and the footer comes first.
+                          items.CurrentCell = New DataGridCell(0, items.TableStyles(0).GridColumnStyles.IndexOf(items.TableStyles(0).GridColumnStyles("HeaderFont")))
+                          Assert.Equal({"页脚", "页头"}, Column(items, "HeaderPlace"))
+                          Assert.Equal({"[制表人]", "[打印日期]"}, Column(items, "HeaderExpressions"))
+                          Dim fonts As New Answer(Sub(fd)
+                                                      Dim sizes As ListBox = fd.Controls.OfType(Of ListBox)().First()
+                                                      sizes.SelectedIndex = sizes.FindStringExact("14")
+                                                      fd.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                                  End Sub)
+                          items.Controls.OfType(Of Button)().Single(Function(b) b.Text = "…").PerformClick()
+                          fonts.Check()
+                          headerFont = CStr(Cell(items, 0, "HeaderFont"))
+
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 1
+                          Application.DoEvents()
+                          Dim fields As DataGrid = Grid(dlg, "grdField")
+                          Assert.Equal({"部门", "姓名", "份数", "金额", "日期", "备注"}, Column(fields, "FieldCode"))
+                          Assert.Equal({"True", "True", "True", "True", "True", "False"}, Column(fields, "FieldCheck"))
+                          Assert.Equal({"左对齐", "左对齐", "右对齐", "右对齐", "左对齐", "左对齐"}, Column(fields, "FieldAlign"))
+                          Assert.Equal("2", Cell(fields, 3, "FieldDec").ToString())
+                          ' The duplicate check, by its button and on OK.
+                          Cell(fields, 2, "FieldNameAs") = "姓名"
+                          Answered(texts, Sub() Click(dlg, "cmdCheck"))
+                          Answered(texts, Sub() Click(dlg, "CmdOk"))
+                          Assert.True(dlg.Visible)
+                          Cell(fields, 2, "FieldNameAs") = "份数"
+                          Answered(texts, Sub() Click(dlg, "cmdCheck"))
+                          ' Print fields, a caption, an alignment.
+                          Cell(fields, 4, "FieldCheck") = False
+                          Cell(fields, 3, "FieldNameAs") = "餐费"
+                          Cell(fields, 1, "FieldAlign") = "居中"
+                          ' 金额 up one, 部门 down one.
+                          fields.CurrentRowIndex = 3
+                          Click(dlg, "cmdUp")
+                          fields.CurrentRowIndex = 0
+                          Click(dlg, "cmdDown")
+                          Assert.Equal({"姓名", "部门", "金额", "份数", "日期", "备注"}, Column(fields, "FieldCode"))
+                          ' A row added and deleted.
+                          Click(dlg, "cmdAdd")
+                          Assert.Equal(7, Column(fields, "FieldCode").Length)
+                          Click(dlg, "CmdDel")
+                          Assert.Equal({"姓名", "部门", "金额", "份数", "日期", "备注"}, Column(fields, "FieldCode"))
+
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 3
+                          Ctl(Of TextBox)(dlg, "txtTitle").Text = "十二月用餐"
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+                  Assert.Equal({"在需要打印的项目内，别名(姓名)重复，不能保存！！！", "在需要打印的项目内，别名(姓名)重复，不能保存！！！", "检验完毕，在需要打印的项目内，别名没有重复. "}, texts)
+                  Assert.EndsWith(",14", headerFont)
+                  Assert.Equal("姓名,部门,金额,份数", rd.GridPrintFields)
+                  Assert.Contains(",金额=餐费,", rd.GridSelectStyle)
+                  Assert.Contains(",姓名.Align=居中,", rd.GridSelectStyle)
+                  Assert.Equal("{[\v30][date]}", rd.PageHeader)
+                  Assert.Equal("{[\v30\t" & headerFont & "][user]}", rd.PageFooter)
+                  Assert.Equal("十二月用餐", rd.PageTitle)
+                  ' The redrawn preview: its table and its page.
+                  Assert.Equal({"姓名", "部门", "餐费", "份数"}, Headings(rd.GetReportTable()))
+                  Dim page As New Page(CType(p.Pages()(0).Image, Bitmap))
+                  Assert.True(page.Has("十二月用餐", rd.FontTitle))
+                  Assert.True(page.Has("餐费", Bold(rd.FontGrid)))
+                  Assert.False(page.Has("日期", Bold(rd.FontGrid)))
+                  Assert.True(page.Has("打印日期: 2026/12/15", rd.FontHeader))
+                  Assert.True(page.Has("制表人: 张三", KHPublicLibrary.PublicString.KhStringToFont(headerFont, "")))
+              End Sub)
+    End Sub
+    <Fact>
+    Public Sub Totals_sort_groups_and_row_to_column_from_the_toolbar_reach_the_report_and_its_preview()
+        Dim rd As ReportDocument = NewReport()
+        Dim p As New Preview(rd)
+        p.Run(Sub()
+                  ' The pickers list the fields by caption and take ticks.
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 2
+                          Pick(Ctl(Of CheckCombo)(dlg, "chcGridTotalFields"), "份数", "金额")
+                          Pick(Ctl(Of CheckCombo)(dlg, "chcGridSortFields"), "部门")
+                          Pick(Ctl(Of CheckCombo)(dlg, "chcGridSumFields"), "部门")
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+                  Assert.Equal({"份数,金额", "部门", "部门"}, {rd.GridTotalFields, rd.GridSortFields, rd.GridSumFields})
+                  Dim t As DataTable = rd.GetReportTable()
+                  ' Eight rows a department, sorted, each followed by its subtotal; the total last.
+                  Dim depts As String() = t.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("部门"))).ToArray()
+                  Assert.Equal({"后勤部", "小计", "财务部", "小计", "销售部", "小计", "合计"}, {depts(7), depts(8), depts(16), depts(17), depts(25), depts(26), depts(27)})
+                  Assert.Equal(28, depts.Length)
+                  Assert.Equal({180D, 172D, 164D, 516D}, {8, 17, 26, 27}.Select(Function(i) CDec(t.Rows(i)("金额"))))
+                  Dim page As New Page(CType(p.Pages()(0).Image, Bitmap))
+                  Assert.True(page.Has("小计", rd.FontGrid))
+
+                  ' Row to column: 份数 spread over a column per 部门; groups dropped.
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 2
+                          Assert.Equal("份数,金额", Ctl(Of CheckCombo)(dlg, "chcGridTotalFields").Value)
+                          Ctl(Of CheckCombo)(dlg, "chcGridSumFields").Value = ""
+                          Pick(Ctl(Of CheckCombo)(dlg, "chcGridRowToColFields"), "部门", "份数")
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+                  Assert.Equal({"部门,份数", ""}, {rd.GridRowToColFields, rd.GridSumFields})
+                  Assert.Equal({"姓名", "份数后勤部", "份数财务部", "份数销售部", "份数", "金额", "日期"}, Headings(rd.GetReportTable()))
+
+                  ' Opened again, it lists the values found in the data, in their order; one moved up.
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 4
+                          Application.DoEvents()
+                          Dim values As DataGrid = Grid(dlg, "grdRowToCol")
+                          Assert.Equal({"销售部", "财务部", "后勤部"}, Column(values, "RowToColValue"))
+                          Assert.Equal({"新增", "新增", "新增"}, Column(values, "RowToColState"))
+                          values.CurrentRowIndex = 2
+                          Click(dlg, "cmdUp")
+                          Assert.Equal({"销售部", "后勤部", "财务部"}, Column(values, "RowToColValue"))
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+                  Assert.Equal("部门:销售部,后勤部,财务部", rd.RowToColValues)
+                  Assert.Equal({"姓名", "份数销售部", "份数后勤部", "份数财务部", "份数", "金额", "日期"}, Headings(rd.GetReportTable()))
+              End Sub)
+    End Sub
+End Class
