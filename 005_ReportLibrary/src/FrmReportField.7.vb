@@ -229,28 +229,20 @@ Partial Public Class FrmReportField
             If strFieldName.Substring(0, 1) >= "A" And strFieldName.Substring(0, 1) <= "z" Then
                 intSubscript = strFieldName.Length - 1
                 intIndex1 = 0
-                Do
-                    Do While intIndex1 <= intSubscript
-                        If strFieldName.Substring(intIndex1, 1) >= "0" And strFieldName.Substring(intIndex1, 1) <= "9" And intIndex1 < strFieldName.Length - 1 Then
-                            strFieldName = strFieldName.Substring(intIndex1 + 1)
-                            Exit Do
-                        Else
-                            intIndex1 = intIndex1 + 1
-                        End If
-                    Loop
-
-                    If Len(strString1) <= 0 Then
+                Do While intIndex1 <= intSubscript
+                    If strFieldName.Substring(intIndex1, 1) >= "0" And strFieldName.Substring(intIndex1, 1) <= "9" And intIndex1 < strFieldName.Length - 1 Then
+                        strFieldName = strFieldName.Substring(intIndex1 + 1)
                         Exit Do
-                    End If
-
-                    strFieldName = strString1
-                    intIndex3 = 2
-                    If intIndex2 <= tabField.Rows.Count - 1 Then
-                        strFieldName = strString1 & CStr(intIndex3)
-                        intIndex3 = intIndex3 + 1
                     Else
-                        Exit Do
+                        intIndex1 = intIndex1 + 1
                     End If
+                Loop
+                ' A name that a row already has gets the next number: 名称, 名称2, 名称3.
+                strString1 = strFieldName
+                intIndex3 = 2
+                Do While tabField.Select("FieldName='" & strFieldName.Replace("'", "''") & "'").Length > 0
+                    strFieldName = strString1 & CStr(intIndex3)
+                    intIndex3 = intIndex3 + 1
                 Loop
             Else
             End If

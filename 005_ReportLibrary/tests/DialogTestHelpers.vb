@@ -175,8 +175,8 @@ End Class
 
 ''' <summary>
 ''' Answers the next form that opens: a timer on this thread, run by that form's modal loop, hands
-''' the first new form, visible on two ticks running, to the action. A failing action, or a modal
-''' form left open by it, closes the form; Check rethrows.
+''' the newest new form, visible on two ticks running, to the action. A failing action, or a modal
+''' form left open by it, closes the forms it opened; Check rethrows.
 ''' </summary>
 Friend Class Answer
     Private ReadOnly m_Before As New List(Of Form)
@@ -199,8 +199,14 @@ Friend Class Answer
     Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
         m_Ticks += 1
         If m_Ticks > 200 Then m_Timer.Stop()
-        For Each f As Form In Application.OpenForms
+        ' The newest form first: a message box that a form's Load shows comes after that form.
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse()
             If f.Visible AndAlso Not m_Before.Contains(f) Then
+                ' After a failure the forms still open are closed, one a tick, so the modal calls return.
+                If m_Failure IsNot Nothing Then
+                    f.Close()
+                    Return
+                End If
                 ' A form whose Load lets a tick run (Visible, DoEvents) is answered one tick later.
                 If f IsNot m_Candidate Then
                     m_Candidate = f
@@ -214,6 +220,7 @@ Friend Class Answer
                 Catch ex As Exception
                     m_Failure = ex
                     f.Close()
+                    m_Timer.Start()
                 End Try
                 Return
             End If

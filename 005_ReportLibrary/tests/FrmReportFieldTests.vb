@@ -179,4 +179,110 @@ Public Class FrmReportFieldTests
                   Assert.Equal({"姓名", "份数销售部", "份数后勤部", "份数财务部", "份数", "金额", "日期"}, Headings(rd.GetReportTable()))
               End Sub)
     End Sub
+    ''' <summary>
+    ''' Opens the dialog on rd as the toolbar does, runs steps on it and returns its result.
+    ''' </summary>
+    Private Shared Function Opened(ByVal rd As ReportDocument, ByVal steps As Action(Of Form)) As DialogResult
+        Using frm As New FrmReportField
+            frm.pd = rd
+            Dim answer As New Answer(steps)
+            Dim result As DialogResult = frm.ShowDialog()
+            answer.Check()
+            Return result
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Captions_that_begin_with_an_ASCII_letter_keep_their_names_and_a_repeated_one_is_numbered()
+        Dim t As New DataTable("T")
+        t.Columns.Add("Name", GetType(String))
+        t.Columns.Add("Amount", GetType(Decimal))
+        t.Columns.Add("Qty", GetType(Integer))
+        t.Columns.Add("A1Name", GetType(String))
+        t.Rows.Add("a", 1D, 2, "b")
+        Dim rd As New ReportDocument(t)
+        rd.GridPrintFields = "Name,Amount,Qty,A1Name"
+        rd.GridSelectStyle = "Amount.Expressions=Qty*2"
+        Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
+                                                     Assert.Equal({"Name", "Amount", "Qty", "Name2"}, Column(Grid(dlg, "grdField"), "FieldNameAs"))
+                                                     Click(dlg, "CmdOk")
+                                                 End Sub))
+        Assert.StartsWith("Name.Index=0,Name=Name,", rd.GridSelectStyle)
+        Assert.Contains(",A1Name=Name2,", rd.GridSelectStyle)
+    End Sub
+
+    <Fact>
+    Public Sub Pickers_show_captions_on_the_statistics_tab_and_OK_stores_codes()
+        Dim t As New DataTable("T")
+        For Each c As String In {"dept", "name", "qty", "amt"}
+            t.Columns.Add(c, If(c = "qty" OrElse c = "amt", GetType(Decimal), GetType(String)))
+        Next
+        t.Rows.Add("a", "b", 1D, 2D)
+        Dim rd As New ReportDocument(t)
+        rd.GridPrintFields = "dept,name,qty,amt"
+        rd.GridSelectStyle = "dept=部门,name=姓名,qty=份数,amt=金额"
+        rd.GridTotalFields = "amt"
+        rd.GridSortFields = "dept"
+        Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
+                                                     Assert.Equal("amt", Ctl(Of CheckCombo)(dlg, "chcGridTotalFields").Value)
+                                                     Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 2
+                                                     Assert.Equal("部门", Ctl(Of CheckCombo)(dlg, "chcGridSortFields").Value)
+                                                     Pick(Ctl(Of CheckCombo)(dlg, "chcGridTotalFields"), "份数")
+                                                     Assert.Equal("金额,份数", Ctl(Of CheckCombo)(dlg, "chcGridTotalFields").Value)
+                                                     Click(dlg, "CmdOk")
+                                                 End Sub))
+        Assert.Equal({"amt,qty", "dept"}, {rd.GridTotalFields, rd.GridSortFields})
+    End Sub
+
+    <Fact>
+    Public Sub A_field_moved_past_a_column_group_passes_the_whole_group()
+        Dim rd As ReportDocument = NewReport()
+        rd.GridSelectStyle &= ",份数.Group=用餐,金额.Group=用餐"
+        Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
+                                                     Dim fields As DataGrid = Grid(dlg, "grdField")
+                                                     fields.CurrentRowIndex = 1
+                                                     Click(dlg, "cmdDown")
+                                                     Assert.Equal({"部门", "份数", "金额", "姓名", "日期", "备注"}, Column(fields, "FieldCode"))
+                                                     Click(dlg, "cmdUp")
+                                                     Assert.Equal({"部门", "姓名", "份数", "金额", "日期", "备注"}, Column(fields, "FieldCode"))
+                                                     fields.CurrentRowIndex = 4
+                                                     Click(dlg, "cmdUp")
+                                                     Assert.Equal({"部门", "姓名", "日期", "份数", "金额", "备注"}, Column(fields, "FieldCode"))
+                                                     Click(dlg, "CmdOk")
+                                                 End Sub))
+        Assert.Equal("部门,姓名,日期,份数,金额", rd.GridPrintFields)
+    End Sub
+
+    <Fact>
+    Public Sub Header_items_with_their_options_read_into_their_rows_and_OK_writes_them_back_unchanged()
+        Dim rd As ReportDocument = NewReport()
+        Dim header As String = "{[\h\s2\w10\n\a\f\r2\t宋体,12]附加文字}{[\v20\c]第二项}"
+        rd.PageHeader = header
+        Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
+                                                     Dim items As DataGrid = Grid(dlg, "grdHeader")
+                                                     ' The left space (\s2) has no column in the grid.
+                                                     Dim cells As String() = {"HeaderCheck", "HeaderLength", "HeaderMultiCol", "HeaderNextRow", "HeaderMultiRow", "HeaderFrame", "HeaderAlign", "HeaderFont", "HeaderExpressions", "HeaderContent"}
+                                                     Assert.Equal({"False", "10", "False", "True", "True", "True", "右对齐2", "宋体,12", "[+附加项]", "附加文字"}, cells.Select(Function(c) Convert.ToString(Cell(items, 0, c))))
+                                                     Assert.Equal({"True", "20", "True", "False", "False", "False", "居中", "", "[+附加项]", "第二项"}, cells.Select(Function(c) Convert.ToString(Cell(items, 1, c))))
+                                                     Click(dlg, "CmdOk")
+                                                 End Sub))
+        Assert.Equal(header, rd.PageHeader)
+    End Sub
+
+    <Fact>
+    Public Sub A_report_without_a_table_warns_and_the_dialog_ends_with_Cancel()
+        Dim rd As ReportDocument = NewReport()
+        rd.PageTable = Nothing
+        Dim texts As New List(Of String)
+        Dim box As New Answer(Sub(m)
+                                  texts.Add(MessageText(m))
+                                  m.Close()
+                              End Sub)
+        Using frm As New FrmReportField
+            frm.pd = rd
+            Assert.Equal(DialogResult.Cancel, frm.ShowDialog())
+        End Using
+        box.Check()
+        Assert.Equal({"报表没有数据，不能设置打印项目"}, texts)
+    End Sub
 End Class
