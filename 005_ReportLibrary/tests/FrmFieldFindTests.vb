@@ -61,4 +61,62 @@ Public Class FrmFieldFindTests
               End Sub)
         Assert.Equal("部门 in('销售部','财务部') and 日期>='2026/12/15' and 日期<'2026/12/17' and 姓名 like '%1%' and 备注 is null and 份数='2'", sql)
     End Sub
+    ''' <summary>
+    ''' Opens the dialog on the meals alone (no field table: it lists the table's columns), runs
+    ''' steps on it, and returns the filter that OK gave and the names it selects.
+    ''' </summary>
+    Private Shared Function Filtered(ByVal steps As Action(Of Form), ByRef sql As String) As String()
+        Dim t As DataTable = MealTable()
+        Using frm As New FrmFieldFind
+            frm.tabData = t
+            Dim opened As New Answer(Sub(dlg)
+                                         steps(dlg)
+                                         Click(dlg, "cmdOk")
+                                     End Sub)
+            Assert.Equal(DialogResult.OK, frm.ShowDialog())
+            opened.Check()
+            sql = frm.ReturnSql
+        End Using
+        Return t.Select(sql).Select(Function(r) CStr(r("姓名"))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub An_opened_bracket_is_closed_a_deleted_first_row_gives_its_relation_up_and_Enter_in_the_value_adds_a_row()
+        Dim sql As String = Nothing
+        Dim names As String() = Filtered(Sub(dlg)
+                                             AddRow(dlg, "日期", " 空值 ", Nothing)
+                                             AddRow(dlg, "部门", " 等于 ", "销售部")
+                                             AddRow(dlg, "份数", " 等于 ", "1", " and (")
+                                             ' Typed into the value box and ended with Enter.
+                                             Ctl(Of ComboBox)(dlg, "cboField").SelectedValue = "金额"
+                                             Ctl(Of ComboBox)(dlg, "cboCondition").SelectedItem = " 大于 "
+                                             Ctl(Of ComboBox)(dlg, "cboRelation").SelectedItem = " or "
+                                             Dim box As TextBox = Ctl(Of CheckCombo)(dlg, "chcFieldValue").Controls.OfType(Of TextBox)().Single()
+                                             box.Text = "25"
+                                             GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(box, New Object() {New KeyPressEventArgs(ChrW(13))})
+                                             Assert.Equal("", Ctl(Of CheckCombo)(dlg, "chcFieldValue").Value)
+                                             Dim list As ListView = Ctl(Of ListView)(dlg, "LvwConditionList")
+                                             Assert.Equal(4, list.Items.Count)
+                                             list.Items(0).Selected = True
+                                             Click(dlg, "cmdDel")
+                                             Assert.Equal({"", " and (", " or "}, list.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                                         End Sub, sql)
+        Assert.Equal("部门='销售部' and (份数='1' or 金额>'25')", sql)
+        Assert.Equal({"员工0", "员工6", "员工12", "员工18", "员工21"}, names)
+    End Sub
+
+    <Fact>
+    Public Sub Not_equal_and_after_on_a_date_not_in_starts_with_ends_with_and_not_null()
+        Dim sql As String = Nothing
+        Dim names As String() = Filtered(Sub(dlg)
+                                             AddRow(dlg, "日期", " 不等于 ", "2026/12/17")
+                                             AddRow(dlg, "日期", " 大于 ", "2026/12/14")
+                                             AddRow(dlg, "部门", " 不包括 ", "后勤部")
+                                             AddRow(dlg, "姓名", " 左包含 ", "员工1")
+                                             AddRow(dlg, "姓名", " 右包含 ", "0")
+                                             AddRow(dlg, "备注", " 非空 ", Nothing)
+                                         End Sub, sql)
+        Assert.Equal("(日期 < '2026/12/17' or 日期>'2026/12/17 23:59:59') and 日期>='2026/12/15' and 部门 not in('后勤部') and 姓名 like '员工1%' and 姓名 like '%0' and 备注 is not null", sql)
+        Assert.Equal({"员工10"}, names)
+    End Sub
 End Class

@@ -75,4 +75,24 @@ Public Class FrmReportPageTests
                   Assert.Equal(2, p.Pages().Length)
               End Sub)
     End Sub
+    <Fact>
+    Public Sub A_landscape_report_opens_with_its_margins_as_they_are_and_portrait_turns_them_back()
+        Dim rd As ReportDocument = NewReport()
+        rd.DefaultPageSettings.Landscape = True
+        rd.DefaultPageSettings.Margins = New Margins(10, 20, 30, 40)
+        Using frm As New FrmReportPage
+            frm.pd = rd
+            Dim opened As New Answer(Sub(dlg)
+                                         Assert.True(Ctl(Of RadioButton)(dlg, "RadPaperLandscape2").Checked)
+                                         Assert.Equal({Cm(10), Cm(20), Cm(30), Cm(40)}, {Nup(dlg, "NupPaperMarginsLeft").Value, Nup(dlg, "NupPaperMarginsRight").Value, Nup(dlg, "NupPaperMarginsTop").Value, Nup(dlg, "NupPaperMarginsBottom").Value})
+                                         Ctl(Of RadioButton)(dlg, "RadPaperLandscape1").Checked = True
+                                         Click(dlg, "cmdOk")
+                                     End Sub)
+            Assert.Equal(DialogResult.OK, frm.ShowDialog())
+            opened.Check()
+        End Using
+        Assert.False(rd.DefaultPageSettings.Landscape)
+        Dim m As Margins = rd.DefaultPageSettings.Margins
+        Assert.Equal({40, 30, 10, 20}, {m.Left, m.Right, m.Top, m.Bottom})
+    End Sub
 End Class
