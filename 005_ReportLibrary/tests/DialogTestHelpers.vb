@@ -67,6 +67,18 @@ Friend Module DialogTestHelpers
     End Sub
 
     ''' <summary>
+    ''' Answers the FontDialog that opens next (Mono's: size and style lists, then OK).
+    ''' </summary>
+    Friend Function FontAnswer(ByVal size As String, Optional ByVal style As String = "Regular") As Answer
+        Return New Answer(Sub(fd)
+                              Dim lists As List(Of ListBox) = fd.Controls.OfType(Of ListBox)().ToList()
+                              lists(0).SelectedIndex = lists(0).FindStringExact(size)
+                              lists(1).SelectedIndex = lists(1).FindStringExact(style)
+                              fd.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                          End Sub)
+    End Function
+
+    ''' <summary>
     ''' A cell of a grid, by the MappingName of its column, read or written through the grid.
     ''' </summary>
     Friend Property Cell(ByVal grid As DataGrid, ByVal row As Integer, ByVal column As String) As Object

@@ -51,12 +51,7 @@ Public Class FrmReportPageTests
                           Ctl(Of RadioButton)(dlg, "RadPaperLandscape2").Checked = True
                           Assert.Equal({Cm(30), Cm(130), Cm(55), Cm(10)}, {Nup(dlg, "NupPaperMarginsLeft").Value, Nup(dlg, "NupPaperMarginsRight").Value, Nup(dlg, "NupPaperMarginsTop").Value, Nup(dlg, "NupPaperMarginsBottom").Value})
                           Nup(dlg, "NupPaperMarginsLeft").Value = 2
-                          Dim fonts As New Answer(Sub(fd)
-                                                      Dim lists As List(Of ListBox) = fd.Controls.OfType(Of ListBox)().ToList()
-                                                      lists(0).SelectedIndex = lists(0).FindStringExact("20")
-                                                      lists(1).SelectedIndex = lists(1).FindStringExact("Bold")
-                                                      fd.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
-                                                  End Sub)
+                          Dim fonts As Answer = FontAnswer("20", "Bold")
                           Click(dlg, "btnTitle")
                           fonts.Check()
                           titleFont = Ctl(Of TextBox)(dlg, "txtFontTitle").Text
