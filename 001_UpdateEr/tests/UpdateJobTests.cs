@@ -66,7 +66,7 @@ namespace UpdateEr.Tests
 				Assert.Equal("first file", File.ReadAllText(Path.Combine(work, "A.txt")));
 				Assert.Equal("second file", File.ReadAllText(Path.Combine(work, "B.txt")));
 				Assert.False(File.Exists(Path.Combine(work, "UPDATE.EXE")));
-				for (int i = 0; i < 50 && !File.Exists(started); i++)
+				for (int i = 0; i < 50 && !(File.Exists(started) && new FileInfo(started).Length > 0); i++)
 					Thread.Sleep(100);
 				Assert.True(File.Exists(started), "QUATEVIO.exe was not started");
 				// From its own folder, so that it finds its libraries beside it.
