@@ -175,11 +175,9 @@ Friend Class Preview
     ''' the dialog that opens. Returns whether the preview was drawn anew within the seconds given.
     ''' </summary>
     Public Function Press(ByVal tip As String, ByVal dialog As Action(Of Form), Optional ByVal seconds As Integer = 10) As Boolean
-        Dim bar As ToolBar = Form.Controls.OfType(Of ToolBar)().Single()
-        Dim button As ToolBarButton = bar.Buttons.Cast(Of ToolBarButton)().Single(Function(b) b.ToolTipText = tip)
         Dim before As Integer = Prints
         Dim opened As New Answer(dialog)
-        GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(bar, New Object() {New ToolBarButtonClickEventArgs(button)})
+        PressButton(Form, tip)
         opened.Check()
         Return WaitFor(Function() Prints > before, seconds)
     End Function
