@@ -120,7 +120,7 @@ Public NotInheritable Class TableDataHelper
             If Len(strWhere) = 0 And Len(strSort) = 0 Then
                 tabReturn = tabTemp.Copy()
             Else
-                RowsTemp = tabTemp.Select(strWhere, strSort)
+                RowsTemp = KhSelectRows(tabTemp, strWhere, strSort)
                 '没有筛选记录和排序指标
                 If RowsTemp.Length = tabTemp.Rows.Count And Len(strSort) = 0 Then
                     tabReturn = tabTemp.Copy()
@@ -160,7 +160,7 @@ Public NotInheritable Class TableDataHelper
 
             blRowExists = False
 
-            RowsTemp = tabTemp.Select(strWhere, strSort)
+            RowsTemp = KhSelectRows(tabTemp, strWhere, strSort)
 
             ' An empty group string also counts as no grouping.
             If strGroup <> Nothing Then
@@ -228,7 +228,7 @@ Public NotInheritable Class TableDataHelper
 
         '如果条件为空则用主键进行查找
         If strWhere <> Nothing Or strSort <> Nothing Then
-            RowsTemp = tabTemp.Select(strWhere, strSort)
+            RowsTemp = KhSelectRows(tabTemp, strWhere, strSort)
             If RowsTemp.Length > 0 Then
                 RowTemp = RowsTemp(0)
             End If
@@ -262,7 +262,7 @@ Public NotInheritable Class TableDataHelper
 
         Dim strResult As String = ""
 
-        Dim rows() As DataRow = tabTemp.Select(strWhere, strSort)
+        Dim rows() As DataRow = KhSelectRows(tabTemp, strWhere, strSort)
         For i As Integer = 0 To rows.Length - 1
             If strResult = "" Then
                 strResult = rows(i).Item(strFieldName).ToString
@@ -290,7 +290,7 @@ Public NotInheritable Class TableDataHelper
 
         Dim i As Integer
 
-        RowsSet = tabTemp.Select(strWhere, strSort)
+        RowsSet = KhSelectRows(tabTemp, strWhere, strSort)
 
         ' The function returns True only when at least one row matched the filter.
         If RowsSet Is Nothing OrElse RowsSet.Length = 0 Then Return False
@@ -305,5 +305,17 @@ Public NotInheritable Class TableDataHelper
 
     End Function
 
+
+    ' The rows of tabTemp that strWhere selects, in strSort's order; with no sort, in the table's order
+    ' (Mono's Select without a sort orders them by the index it builds on the filter's columns).
+    Private Shared Function KhSelectRows(ByVal tabTemp As DataTable, ByVal strWhere As String, ByVal strSort As String) As DataRow()
+        If Len(strSort) > 0 Then Return tabTemp.Select(strWhere, strSort)
+        Dim view As New DataView(tabTemp, strWhere, "", DataViewRowState.CurrentRows)
+        Dim rows(view.Count - 1) As DataRow
+        For i As Integer = 0 To view.Count - 1
+            rows(i) = view(i).Row
+        Next
+        Return rows
+    End Function
 
 End Class

@@ -42,6 +42,17 @@ Public Class TableDataHelperTests
     End Sub
 
     <Fact>
+    Public Sub KHTableCopy_with_a_filter_and_no_sort_keeps_the_table_order()
+        Dim t As DataTable = Items()
+        ' The report's 过滤条件 copies this way (KHTableCopy(_PageTable, , _GridPrintWhere)).
+        Assert.Equal(New Object() {2, 1, 5, 4}, (From r As DataRow In TableDataHelper.KHTableCopy(t, , "Qty <> 3").Rows Select r("Qty")).ToArray())
+        Assert.Equal(New Object() {"aa", "ab", "ca", "ac"}, (From r As DataRow In TableDataHelper.KHTableCopy(t, "Name", "Qty <> 3").Rows Select r("Name")).ToArray())
+        Assert.Equal("aa", TableDataHelper.KhTableGetFieldValue(t, "Name", "Qty < 3", Nothing))
+        ' A given sort orders them.
+        Assert.Equal(New Object() {1, 2, 4, 5}, (From r As DataRow In TableDataHelper.KHTableCopy(t, , "Qty <> 3", "Qty").Rows Select r("Qty")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub KHTableCopy_without_arguments_is_a_separate_full_copy()
         Dim t As DataTable = Items()
         Dim copy As DataTable = TableDataHelper.KHTableCopy(t)
