@@ -148,7 +148,7 @@ namespace QUATEVIO
 
 			string sql = "select * from ESST_MAS_Results where autoID > 0";
 			if(userID!="")sql = sql + " and doUserID = @userID";
-			if(userIP!="") sql = sql + " and userIP = @userIP";
+			if(userIP!="") sql = sql + " and doIP = @userIP";
 			sql = sql + " and doDateTime >= @startDate and doDateTime <= @endDate";
 			
 			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
@@ -237,7 +237,7 @@ namespace QUATEVIO
 			c3.DataType = System.Type.GetType("System.Int32");
 			dt.Columns.Add(c3);
 
-			int endDay = int.Parse(Public.GetMonthEndDay(date.Month.ToString()));
+			int endDay = DateTime.DaysInMonth(date.Year, date.Month);
 
 			int b1 = 0;
 			int b2 = 0;

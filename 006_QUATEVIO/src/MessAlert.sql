@@ -1,5 +1,5 @@
 -- MessAlert: the tables and columns DBConn's SQL names, in their plainest form (T-SQL).
-create table ESST_MAS_Results (autoID int identity(1,1), itemClassID varchar(10), doUserID varchar(100), doDateTime datetime, doIP varchar(50), userIP varchar(50), name varchar(100), adminMod int);
+create table ESST_MAS_Results (autoID int identity(1,1), itemClassID varchar(10), doUserID varchar(100), doDateTime datetime, doIP varchar(50), name varchar(100), adminMod int);
 create table ESST_MAS_Users (autoID int identity(1,1), userName varchar(100), userIP varchar(50), isAdmin int);
 create table ESST_RuleCodes (userName varchar(100), ruleCodes varchar(200));
 create table ESST_AlertTime (itemID varchar(10), startTime datetime, endTime datetime, isMod int);

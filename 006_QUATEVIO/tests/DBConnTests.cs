@@ -78,6 +78,31 @@ namespace QUATEVIO.Tests
 		}
 
 		[Fact]
+		public void Results_by_IP_count_the_meals_saved_from_that_IP()
+		{
+			string user = Db.NewUser("钱七");
+			DateTime d = new DateTime(2033, 7, 3);
+			DBConn.SaveSelected("", "002", user, d.AddHours(11).AddMinutes(30).ToString(), "10.31.0.1");
+			DBConn.SaveSelected("", "003", user, d.AddHours(18).ToString(), "10.31.0.2");
+
+			DataTable byIP = DBConn.GetResults(user, "", "10.31.0.1", "2033-7-3 0:00:00", "2033-7-5 23:59:59").Tables[0];
+			Assert.Equal(new object[] { "合计", "", "0", "1", "0", "" }, byIP.Rows[3].ItemArray);
+		}
+
+		[Fact]
+		public void Results_by_month_count_the_days_of_that_years_February()
+		{
+			string user = Db.NewUser("孙八");
+			int year = DateTime.Now.Year % 4 == 0 ? 2036 : 2032;   // a leap year other than the current one
+			DBConn.SaveSelected("", "002", user, new DateTime(year, 2, 29, 11, 0, 0).ToString(), "");
+
+			DataTable month = DBConn.GetResultsByMonth(new DateTime(year, 2, 1), user).Tables[0];
+			Assert.Equal(30, month.Rows.Count);
+			Assert.Equal(new object[] { year + "年2月29日", 0, 1, 0 }, month.Rows[28].ItemArray);
+			Assert.Equal(new object[] { "合计", 0, 1, 0 }, month.Rows[29].ItemArray);
+		}
+
+		[Fact]
 		public void A_users_IP_is_registered_once_made_administrator_and_deleted()
 		{
 			string user = Db.NewUser("孙七"), ip = "10.9." + Db.Run.Substring(1, 8);
