@@ -127,14 +127,6 @@ Partial Public Class ReportDocument
         Next
         '页脚输出的处理方式 
         If Me.PageFooterString Is Nothing = False Then
-            ' isChangeQue makes the 30-unit footer reserve come off LabelPrintHeight and go
-            ' onto the bottom margin only once. PrintOut runs for every sheet and also calls
-            ' itself.
-            If Me.isChangeQue = False Then
-                Me.LabelPrintHeight -= 30
-                Me.DefaultPageSettings.Margins.Bottom = Me.DefaultPageSettings.Margins.Bottom + 30
-                Me.isChangeQue = True
-            End If
             intPageFooterTopMargin = Me.DefaultPageSettings.Margins.Bottom
             intPageFooterLeftMargin = Me.DefaultPageSettings.Margins.Left
             intPageFooterRightMargin = Me.DefaultPageSettings.Margins.Right

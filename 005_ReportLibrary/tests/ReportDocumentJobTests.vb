@@ -320,4 +320,22 @@ Public Class ReportDocumentJobTests
         rd.GridPrintWhere = "部门='销售部'"
         Assert.Equal(expected.Skip(4).Take(4).Concat({"合计|||63.0"}), rows(rd.GetReportTable()))
     End Sub
+
+    <Fact>
+    Public Sub An_extra_footer_line_stands_under_a_two_line_footer_from_the_first_rendering_on()
+        Dim rd As ReportDocument = StaffReport(StaffTable(50))
+        rd.PageFooter = "{[\l0]制表人: 张三}{[\n\l0]打印日期: 2026/12/15}"
+        rd.SetPageFooterString = "食堂就餐提醒系统"
+        rd.SetPageFooterFont = New Font("宋体", 9)
+        Dim first As List(Of Page) = PreviewPages(rd)
+        Dim second As List(Of Page) = PreviewPages(rd)
+
+        ' No rule drawn through a footer line: each is found whole.
+        Assert.True(first(0).Has("制表人: 张三", rd.FontFooter) AndAlso first(0).Has("打印日期: 2026/12/15", rd.FontFooter))
+        ' The first rendering is laid out as the second.
+        Assert.Equal(second.Count, first.Count)
+        For i As Integer = 0 To first.Count - 1
+            Assert.True(first(i).Gray.Cast(Of Byte)().SequenceEqual(second(i).Gray.Cast(Of Byte)()), "page " & i + 1 & " differs")
+        Next
+    End Sub
 End Class
