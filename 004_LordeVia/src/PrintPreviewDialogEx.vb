@@ -46,6 +46,15 @@ Public Class PrintPreviewDialogEx
             m_AddedButtons.Add(button)
         Next
         m_ToolBar.Buttons.AddRange(buttons)
+        ' Mono's dialog keeps its Close button on the toolbar, where the added buttons now lie: it
+        ' moves past the last of them, so that a click on each added button reaches the toolbar,
+        ' and the dialog stays wide enough for it beside the Page label and box docked on the right.
+        Dim least As Integer = Width - ClientSize.Width + buttons(buttons.Length - 1).Rectangle.Right
+        For Each c As Control In m_ToolBar.Controls
+            If TypeOf c Is Button Then c.Left = buttons(buttons.Length - 1).Rectangle.Right
+            least += c.Width
+        Next
+        MinimumSize = New Size(least, 0)
     End Sub
 
     ''' <summary>

@@ -2,7 +2,8 @@ Imports System.Drawing.Printing
 
 ''' <summary>
 ''' PrintPreviewDialogEx as ReportDocument builds it: four images, five added buttons (one a
-''' separator), one handler for all of them, and RePreview's Document and Show while it is open.
+''' separator), one handler for all of them, and RePreview's Document and Show while it is open;
+''' a click on each added button.
 ''' </summary>
 Public Class PrintPreviewDialogExTests
     Private m_Pages As Integer
@@ -72,6 +73,31 @@ Public Class PrintPreviewDialogExTests
         Assert.Equal(New String() {"输出到文件"}, clicked.ToArray())
         Assert.Equal(1, pagesBefore)
         Assert.Equal(2, m_Pages)
+        dlg.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub A_click_on_each_added_button_reaches_the_toolbar_and_raises_AddedButtonsClick()
+        Dim buttons(4) As ToolBarButton
+        Dim dlg As PrintPreviewDialogEx = NewDialog(buttons)
+        Dim clicked As New List(Of ToolBarButton)
+        AddHandler dlg.AddedButtonsClick, Sub(sender As Object, e As ToolBarButtonClickEventArgs) clicked.Add(e.Button)
+        Dim driver As New DialogDriver(
+            Sub(f As Form)
+                Dim bar As ToolBar = CType(FindControl(f, Function(c) TypeOf c Is ToolBar), ToolBar)
+                For Each button As ToolBarButton In buttons
+                    If button.Style = ToolBarButtonStyle.Separator Then Continue For
+                    Dim centre As New Point(button.Rectangle.X + button.Rectangle.Width \ 2, button.Rectangle.Y + button.Rectangle.Height \ 2)
+                    ' No control of the dialog's lies there: the click goes to the toolbar.
+                    Assert.Null(bar.GetChildAtPoint(centre))
+                    CallProtected(bar, GetType(Control), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0))
+                    CallProtected(bar, GetType(Control), "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0))
+                Next
+                f.Close()
+            End Sub)
+        dlg.ShowDialog()
+        driver.Check()
+        Assert.Equal(New ToolBarButton() {buttons(0), buttons(1), buttons(2), buttons(4)}, clicked.ToArray())
         dlg.Dispose()
     End Sub
 End Class
