@@ -70,5 +70,23 @@ Public Class PrintPreviewDialogEx
 
     Private Sub m_ToolBar_ButtonClick(ByVal sender As Object, ByVal e As ToolBarButtonClickEventArgs) Handles m_ToolBar.ButtonClick
         If m_AddedButtons.Contains(e.Button) Then RaiseEvent AddedButtonsClick(Me, e)
+        ' Mono's own print button, the first, only writes "do print here": it prints Document, as on
+        ' Windows. Mono's preview leaves its own print controller on Document, so the print goes
+        ' through Mono's default one, and the preview's goes back after it.
+        If e.Button Is m_ToolBar.Buttons(0) Then
+            Dim preview As Printing.PrintController = Document.PrintController
+            Document.PrintController = New Printing.StandardPrintController()
+            Document.Print()
+            Document.PrintController = preview
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Gives Document Mono's default print controller back, in place of the preview's, so that a
+    ''' later Print reaches the printer.
+    ''' </summary>
+    Protected Overrides Sub OnClosed(ByVal e As EventArgs)
+        If Document IsNot Nothing Then Document.PrintController = New Printing.StandardPrintController()
+        MyBase.OnClosed(e)
     End Sub
 End Class

@@ -3,7 +3,7 @@ Imports System.Drawing.Printing
 ''' <summary>
 ''' PrintPreviewDialogEx as ReportDocument builds it: four images, five added buttons (one a
 ''' separator), one handler for all of them, and RePreview's Document and Show while it is open;
-''' a click on each added button.
+''' a click on each added button, and the dialog's print button.
 ''' </summary>
 Public Class PrintPreviewDialogExTests
     Private m_Pages As Integer
@@ -58,7 +58,7 @@ Public Class PrintPreviewDialogExTests
                 Assert.Equal(Color.Red.ToArgb(), CType(bar.ImageList.Images(buttons(0).ImageIndex), Bitmap).GetPixel(8, 8).ToArgb())
                 Assert.Equal(-1, buttons(3).ImageIndex)
                 ' The dialog's own buttons raise nothing.
-                CallProtected(bar, GetType(ToolBar), "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(0)))
+                CallProtected(bar, GetType(ToolBar), "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(1)))
                 CallProtected(bar, GetType(ToolBar), "OnButtonClick", New ToolBarButtonClickEventArgs(last))
                 Application.DoEvents()
                 pagesBefore = m_Pages
@@ -100,4 +100,55 @@ Public Class PrintPreviewDialogExTests
         Assert.Equal(New ToolBarButton() {buttons(0), buttons(1), buttons(2), buttons(4)}, clicked.ToArray())
         dlg.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub The_print_button_prints_the_previewed_document_to_the_PDF_printer()
+        Dim buttons(4) As ToolBarButton
+        Dim dlg As PrintPreviewDialogEx = NewDialog(buttons)
+        Dim doc As New PrintDocument()
+        ' Digits only: letters such as "ff" print as one ligature glyph, which pdftotext cannot read.
+        Dim marker As String = Date.Now.Ticks.ToString()
+        Dim started As Date = Date.Now.AddSeconds(-1)
+        AddHandler doc.BeginPrint, Sub() m_Pages = 0
+        AddHandler doc.PrintPage, Sub(sender As Object, e As PrintPageEventArgs)
+                                      m_Pages += 1
+                                      e.Graphics.DrawString(marker & " 第" & m_Pages & "页", SystemFonts.DefaultFont, Brushes.Black, 50, 50)
+                                      e.HasMorePages = m_Pages < 2
+                                  End Sub
+        dlg.Document = doc
+        Dim driver As New DialogDriver(
+            Sub(f As Form)
+                ' The preview is drawn first, then its print button is pressed.
+                For i As Integer = 1 To 50
+                    If m_Pages = 2 Then Exit For
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(100)
+                Next
+                Assert.Equal(2, m_Pages)
+                Dim bar As ToolBar = CType(FindControl(f, Function(c) TypeOf c Is ToolBar), ToolBar)
+                CallProtected(bar, GetType(ToolBar), "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(0)))
+                f.Close()
+            End Sub)
+        dlg.ShowDialog()
+        driver.Check()
+        dlg.Dispose()
+        ' cups-pdf writes the job into the owner's ~/PDF: the one with this document's text, of two pages.
+        Dim folder As String = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim pdf As String = Nothing
+        For i As Integer = 1 To 100
+            If IO.Directory.Exists(folder) Then pdf = IO.Directory.GetFiles(folder, "*.pdf").FirstOrDefault(Function(file) IO.File.GetLastWriteTime(file) >= started AndAlso Tool("pdftotext", file, "-").Contains(marker))
+            If pdf IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(200)
+        Next
+        Assert.NotNull(pdf)
+        Assert.Matches("Pages:\s+2\n", Tool("pdfinfo", pdf))
+    End Sub
+
+    Private Shared Function Tool(ByVal name As String, ByVal file As String, Optional ByVal args As String = "") As String
+        Using p As Process = Process.Start(New ProcessStartInfo(name, """" & file & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim text As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return text
+        End Using
+    End Function
 End Class
