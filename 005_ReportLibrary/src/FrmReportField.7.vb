@@ -218,7 +218,8 @@ Partial Public Class FrmReportField
             grdField.TableStyles.Add(tsFieldDefine)
         End If
 
-        strSelectSql = pd.GridSelectSql
+        ' A report made from a table has no select statement (Nothing); 删旧项 edits it as text.
+        strSelectSql = If(pd.GridSelectSql, "")
         ' GridCanPrintFields decides which fields get a row at all, while GridPrintFields only
         ' sets the print checkbox. An empty GridCanPrintFields lets every field in.
         strPrintFields = pd.GridCanPrintFields

@@ -94,6 +94,18 @@ Friend Module DialogTestHelpers
         End Set
     End Property
 
+    ''' <summary>
+    ''' Clicks a cell of a grid as the mouse does: a press and a release at its middle.
+    ''' </summary>
+    Friend Sub ClickCell(ByVal grid As DataGrid, ByVal row As Integer, ByVal column As String)
+        Dim bounds As Rectangle = grid.GetCellBounds(row, ColumnOf(grid, column))
+        Dim press As New MouseEventArgs(MouseButtons.Left, 1, bounds.X + bounds.Width \ 2, bounds.Y + bounds.Height \ 2, 0)
+        For Each name As String In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(grid, New Object() {press})
+        Next
+        Application.DoEvents()
+    End Sub
+
     Private Function ColumnOf(ByVal grid As DataGrid, ByVal column As String) As Integer
         Return grid.TableStyles(0).GridColumnStyles.IndexOf(grid.TableStyles(0).GridColumnStyles(column))
     End Function

@@ -175,6 +175,27 @@ Public Class FrmReportFieldTests
                   Assert.Equal({"姓名", "份数销售部", "份数后勤部", "份数财务部", "份数", "金额", "日期"}, Headings(rd.GetReportTable()))
               End Sub)
     End Sub
+
+    <Fact>
+    Public Sub A_field_of_the_table_deleted_goes_and_OK_redraws_the_preview_without_it()
+        Dim rd As ReportDocument = NewReport()
+        Dim p As New Preview(rd)
+        p.Run(Sub()
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          Dim fields As DataGrid = Grid(dlg, "grdField")
+                          ClickCell(fields, FieldRow(dlg, "日期"), "FieldNameAs")
+                          Click(dlg, "CmdDel")
+                          Assert.Equal({"部门", "姓名", "份数", "金额", "备注"}, Column(fields, "FieldCode"))
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+                  Assert.Equal("部门,姓名,份数,金额", rd.GridPrintFields)
+                  Assert.Equal({"部门", "姓名", "份数", "金额"}, Headings(rd.GetReportTable()))
+                  Dim page As New Page(CType(p.Pages()(0).Image, Bitmap))
+                  Assert.True(page.Has("金额", Bold(rd.FontGrid)))
+                  Assert.False(page.Has("日期", Bold(rd.FontGrid)))
+              End Sub)
+    End Sub
     ''' <summary>
     ''' Opens the dialog on rd as the toolbar does, runs steps on it and returns its result.
     ''' </summary>
