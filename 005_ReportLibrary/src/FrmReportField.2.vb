@@ -243,7 +243,11 @@ Partial Public Class FrmReportField
                 Next
             End If
 
+            ' While the list takes no new rows, Mono's DataGrid keeps no row for an empty one, and
+            ' the first item added made it throw inside and stop moving its current row.
+            tabHeader.DefaultView.AllowNew = True
             tabHeader.Rows.Add(Row)
+            tabHeader.DefaultView.AllowNew = False
             ' Moves the cursor to the new row, so a following combo change edits it.
             grdHeader.CurrentRowIndex = tabHeader.Rows.Count - 1
 

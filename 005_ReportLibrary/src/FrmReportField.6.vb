@@ -155,6 +155,9 @@ Partial Public Class FrmReportField
 
 
         If pd.GridRowToColFields <> _str AndAlso Len(pd.GridRowToColFields) > 0 AndAlso pd.PageTable.Rows.Count > 0 Then
+            ' Rebuilt with new rows allowed, as a header item is added (cmdAdd_Click): Mono's DataGrid
+            ' keeps a row for the first value.
+            tabRowToCol.DefaultView.AllowNew = True
             tabRowToCol.Rows.Clear()  '项目名称和项目值
             Dim sep(0) As Char
             Dim strSelectstyle, strSelectKey As String
@@ -254,6 +257,7 @@ Partial Public Class FrmReportField
             Next
             ' Rebuilt rows are marked unchanged, so they do not appear as pending edits.
             tabRowToCol.AcceptChanges()
+            tabRowToCol.DefaultView.AllowNew = False
 
             tabGridField = Nothing
         End If

@@ -196,6 +196,57 @@ Public Class FrmReportFieldTests
                   Assert.False(page.Has("日期", Bold(rd.FontGrid)))
               End Sub)
     End Sub
+
+    <Fact>
+    Public Sub Two_header_items_added_to_none_the_cursor_on_the_second_the_first_clicked_and_deleted()
+        Dim rd As ReportDocument = NewReport()
+        Dim p As New Preview(rd)
+        p.Run(Sub()
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 0
+                          Application.DoEvents()
+                          Dim items As DataGrid = Grid(dlg, "grdHeader")
+                          Click(dlg, "cmdAdd")
+                          Cell(items, 0, "HeaderContent") = "单位:食堂"
+                          Click(dlg, "cmdAdd")
+                          Cell(items, 1, "HeaderContent") = "删除我"
+                          Assert.Equal(1, items.CurrentRowIndex)
+                          ClickCell(items, 0, "HeaderContent")
+                          Assert.Equal(0, items.CurrentRowIndex)
+                          Click(dlg, "CmdDel")
+                          Assert.Equal({"删除我"}, Column(items, "HeaderContent"))
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+                  Assert.Equal("{[\v30]删除我}", rd.PageHeader)
+                  Dim page As New Page(CType(p.Pages()(0).Image, Bitmap))
+                  Assert.True(page.Has("删除我", rd.FontHeader))
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Row_to_column_values_listed_anew_a_click_selects_the_row_deleted()
+        Dim rd As ReportDocument = NewReport()
+        Dim p As New Preview(rd)
+        p.Run(Sub()
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 2
+                          Pick(Ctl(Of CheckCombo)(dlg, "chcGridTotalFields"), "份数")
+                          Pick(Ctl(Of CheckCombo)(dlg, "chcGridRowToColFields"), "部门", "份数")
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 4
+                          Application.DoEvents()
+                          Dim values As DataGrid = Grid(dlg, "grdRowToCol")
+                          Assert.Equal({"销售部", "财务部", "后勤部"}, Column(values, "RowToColValue"))
+                          ClickCell(values, 2, "RowToColValue")
+                          Assert.Equal(2, values.CurrentRowIndex)
+                          Click(dlg, "CmdDel")
+                          Assert.Equal({"销售部", "财务部"}, Column(values, "RowToColValue"))
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+                  Assert.Equal("部门:销售部,财务部", rd.RowToColValues)
+              End Sub)
+    End Sub
     ''' <summary>
     ''' Opens the dialog on rd as the toolbar does, runs steps on it and returns its result.
     ''' </summary>
