@@ -172,7 +172,7 @@ Partial Public Class FrmReportField
 
             sep(0) = ","c
             ' Entries are read in pairs: a grouping key column, then the value column that decides
-            ' whether a row counts.
+            ' whether a row counts. A last key without its value column is passed over.
             tmpArray = pd.GridRowToColFields.Split(sep)
             If Len(pd.RowToColValues) > 0 Then
                 sep(0) = ";"c
@@ -187,7 +187,7 @@ Partial Public Class FrmReportField
 
             ' i2 is not reset per pair, so order numbers keep rising across all keys, and each
             ' key's values stay adjacent.
-            For i = 0 To tmpArray.Length - 1 Step 2
+            For i = 0 To tmpArray.Length - 2 Step 2
                 ' A pair is skipped unless both columns exist in PageTable.
                 If tabGridField.Columns.IndexOf(tmpArray(i)) >= 0 And tabGridField.Columns.IndexOf(tmpArray(i + 1)) >= 0 Then
                     strSelectKey = tmpArray(i)

@@ -225,6 +225,30 @@ Public Class FrmReportFieldTests
     End Sub
 
     <Fact>
+    Public Sub A_row_to_column_field_picked_alone_is_kept_and_the_dialog_opens_again()
+        Dim rd As ReportDocument = NewReport()
+        Dim p As New Preview(rd)
+        p.Run(Sub()
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 2
+                          Pick(Ctl(Of CheckCombo)(dlg, "chcGridTotalFields"), "份数")
+                          Pick(Ctl(Of CheckCombo)(dlg, "chcGridRowToColFields"), "部门")
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+                  Assert.Equal("部门", rd.GridRowToColFields)
+                  ' Opened again: the key without its value field lists no values.
+                  Assert.True(p.Press("项目设置",
+                      Sub(dlg)
+                          Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 4
+                          Application.DoEvents()
+                          Assert.Empty(Column(Grid(dlg, "grdRowToCol"), "RowToColValue"))
+                          Click(dlg, "CmdOk")
+                      End Sub), "the preview was not drawn anew")
+              End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Row_to_column_values_listed_anew_a_click_selects_the_row_deleted()
         Dim rd As ReportDocument = NewReport()
         Dim p As New Preview(rd)
