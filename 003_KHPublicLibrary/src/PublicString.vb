@@ -266,7 +266,7 @@ Public NotInheritable Class PublicString
         If strSource Is Nothing OrElse strSub Is Nothing Then Return Nothing
         If blnIgnoreCase = True Then strSub = "(?i:" & strSub & ")"
         Dim MatchCol As MatchCollection = Regex.Matches(strSource, strSub)
-        If MatchCol.Count > 0 Then
+        If MatchCol.Count > intCount Then
             Return MatchCol(intCount).Value
         Else
             Return ""
@@ -321,6 +321,7 @@ Public NotInheritable Class PublicString
     '''</summary>
     Public Shared Function KhSplitstr(ByVal strSource As String, ByVal strDelimiters() As String, Optional ByVal blnIgnoreCase As Boolean = True) As String()
         If strSource Is Nothing OrElse strDelimiters Is Nothing Then Return Nothing
+        strDelimiters = CType(strDelimiters.Clone(), String())
         For intCount As Integer = 1 To strDelimiters.Length - 1
             If blnIgnoreCase = True Then strDelimiters(intCount) = "(?i:" & strDelimiters(intCount) & ")"
             strSource = Regex.Replace(strSource, strDelimiters(intCount), strDelimiters(0))
@@ -373,7 +374,7 @@ Public NotInheritable Class PublicString
         If strSource Is Nothing OrElse strDelimiters Is Nothing OrElse intCount < 0 Then strSubstr = "" : Return False
         '根据intCount计算lngStr0
         lngStr0 = CLng(IIf(intCount = 0, lngStr0 + 1, intCount))
-        Dim strReturnInfo As String() = KhSplitstr(strSource, strDelimiters)
+        Dim strReturnInfo As String() = KhSplitstr(strSource, strDelimiters, blnIgnoreCase)
         If strReturnInfo IsNot Nothing AndAlso lngStr0 <= strReturnInfo.Length Then
             strSubstr = strReturnInfo(lngStr0 - 1)
             Return True

@@ -14,7 +14,12 @@ Public Class PublicStringTests
         Assert.True(PublicString.KhSubstr("a||b", New String() {"\|\|"}, s, 2))
         Assert.Equal("b", s)
         ' Delimiters are patterns matched without case; the others become the first.
-        Assert.Equal(New String() {"1", "2", "3", "4"}, PublicString.KhSplitstr("1x2X3;4", New String() {"x", ";"}))
+        Dim delims() As String = {"x", ";"}
+        Assert.Equal(New String() {"1", "2", "3", "4"}, PublicString.KhSplitstr("1x2X3;4", delims))
+        ' The caller's delimiters stay as given, so the same array splits alike again.
+        Assert.Equal(New String() {"1", "2", "3", "4"}, PublicString.KhSplitstr("1x2X3;4", delims))
+        Assert.True(PublicString.KhSubstr("1X2x3", New String() {"x"}, s, 1, False))
+        Assert.Equal("1X2", s)
         Assert.Equal(2, PublicString.KhSubstrIndex("a,b,c", ",", "c"))
         Assert.Equal(-1, PublicString.KhSubstrIndex("a,b,c", ",", "d"))
     End Sub
@@ -63,6 +68,7 @@ Public Class PublicStringTests
         Assert.Equal(New String() {"1", "22"}, PublicString.KHFindstr("a1b22c", "\d+"))
         Assert.Null(PublicString.KHFindstr("abc", "\d+"))
         Assert.Equal("22", PublicString.KHFindstr("a1b22c", "\d+", 1))
+        Assert.Equal("", PublicString.KHFindstr("a1b22c", "\d+", 2))
         Assert.Equal("SELECT A from T", PublicString.KHReplacestr("Select A from T", "select", "SELECT"))
         ' The Char overload blanks each match with as many characters.
         Assert.Equal("a*b", PublicString.KHReplacestr("a.b", "\.", "*"c))
