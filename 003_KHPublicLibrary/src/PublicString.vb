@@ -1035,6 +1035,7 @@ Public NotInheritable Class PublicString
                         astrtmp(3, intReturnRow) = CStr(Int(fntFont1.GetHeight(g) * sngFontMHeigth))
                         astrtmp(4, intReturnRow) = CStr(intReturnHeigth)
                         astrtmp(5, intReturnRow) = CStr(Int(fntFont1.GetHeight(g)))
+                        If fntFont1 IsNot FontSource Then fntFont1.Dispose()
                         astrtmp(6, intReturnRow) = CStr(intReturnWidth)
                         If strGroupIsNull.IndexOf("\f") >= 0 Then
                             astrtmp(7, intReturnRow) = "1"

@@ -531,8 +531,9 @@ Public NotInheritable Class PublicSystem
         'FORM_INFO_1), and the address of the FORM_INFO_1
         'structure.
         result = PublicAPI.AddForm(hPrinter, 1, pForm)
-        ' The unmanaged copy is freed right after AddForm and before the result is checked, so it
-        ' is released whether the call worked or failed.
+        ' The unmanaged copy, with its copy of the form name, is freed right after AddForm and
+        ' before the result is checked, so it is released whether the call worked or failed.
+        Marshal.DestroyStructure(pForm, GetType(PublicAPI.FORM_INFO_1))
         Marshal.FreeHGlobal(pForm)
 
         PublicAPI.ClosePrinter(hPrinter)
