@@ -128,6 +128,26 @@ Public Class ColumnStyleTests
     End Sub
 
     <Fact>
+    Public Sub Text_box_with_button_reports_text_it_cannot_store()
+        Dim t As DataTable = NewTable()
+        t.Columns.Add("Count", GetType(Integer))
+        t.Rows(0)("Count") = 5
+        Dim col As New DataGridTextBoxButtonColumn()
+        col.MappingName = "Count"
+        Dim grid As DataGridEx.DataGridEx = ShowGrid(t, col)
+        Try
+            grid.CurrentCell = New DataGridCell(0, 0)
+            Application.DoEvents()
+            col.TextBox.Text = "五份"
+            Dim cm As CurrencyManager = CType(grid.BindingContext(t), CurrencyManager)
+            Assert.False(CBool(CallProtected(col, GetType(DataGridTextBoxButtonColumn), "Commit", cm, 0)))
+            Assert.Equal(5, t.Rows(0)("Count"))
+        Finally
+            grid.FindForm().Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Bool_and_text_Ex_columns_paint_through_CellPaint()
         Dim t As DataTable = NewTable()
         t.Rows(1)("Pin") = True
@@ -189,6 +209,42 @@ Public Class ColumnStyleTests
             Assert.True(overlay.IsDisposed)
             Assert.Null(FindControl(grid, Function(c) TypeOf c Is PushPinControl))
             Assert.Equal(False, t.Rows(0)("Pin"))
+        Finally
+            grid.FindForm().Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Push_pin_column_frees_its_lock_after_repainting_the_edited_row()
+        Dim t As DataTable = NewTable()
+        Dim pin As DataGridPushPinColumn = PinColumn()
+        Dim grid As DataGridEx.DataGridEx = ShowGrid(t, TextColumn("Name"), pin)
+        Dim lock As Threading.Mutex = CType(GetType(DataGridPushPinColumn).GetField("m", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(pin), Threading.Mutex)
+        ' Whether another thread can take the lock at once.
+        Dim free As Func(Of Boolean) = Function()
+                                           Dim taken As Boolean
+                                           Dim other As New Threading.Thread(Sub()
+                                                                                 taken = lock.WaitOne(0)
+                                                                                 If taken Then lock.ReleaseMutex()
+                                                                             End Sub)
+                                           other.Start()
+                                           other.Join()
+                                           Return taken
+                                       End Function
+        Try
+            grid.CurrentCell = New DataGridCell(1, 1)
+            grid.Refresh()
+            Application.DoEvents()
+            Assert.NotNull(FindControl(grid, Function(c) TypeOf c Is PushPinControl))
+            grid.Refresh()
+            Assert.True(free(), "the grid's repaint kept the lock")
+            Dim cm As CurrencyManager = CType(grid.BindingContext(t), CurrencyManager)
+            Using g As Graphics = grid.CreateGraphics()
+                CallProtected(pin, GetType(DataGridPushPinColumn), "Paint", g, grid.GetCellBounds(1, 1), cm, 1)
+                Assert.True(free(), "Paint(g, bounds, source, row) kept the lock")
+                CallProtected(pin, GetType(DataGridPushPinColumn), "Paint", g, grid.GetCellBounds(1, 1), cm, 1, False)
+                Assert.True(free(), "Paint(g, bounds, source, row, alignToRight) kept the lock")
+            End Using
         Finally
             grid.FindForm().Close()
         End Try

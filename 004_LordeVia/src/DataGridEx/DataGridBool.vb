@@ -31,10 +31,10 @@ Public Class DataGridBoolColumnEx
 
     Private m_TrueBrush As SolidBrush
 
-    Public Overloads Sub Dispose()
-        MyBase.Dispose()
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        MyBase.Dispose(disposing)
         ' Only the colour constructor creates the brush.
-        If m_TrueBrush IsNot Nothing Then
+        If disposing AndAlso m_TrueBrush IsNot Nothing Then
             m_TrueBrush.Dispose()
         End If
     End Sub

@@ -433,6 +433,8 @@ Public Class DataGridComboBoxColumn
         Dim foreBrush As Brush = New SolidBrush(Me.DataGridTableStyle.ForeColor)
 
         Me.PaintText(g, Bounds, Text, backBrush, foreBrush, AlignToRight)
+        backBrush.Dispose()
+        foreBrush.Dispose()
     End Sub
     Private Overloads Sub PaintText(ByVal g As Graphics, ByVal TextBounds As Rectangle, _
             ByVal Text As String, ByVal BackBrush As Brush, _

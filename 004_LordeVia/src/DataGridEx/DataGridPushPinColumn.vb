@@ -121,9 +121,10 @@ Public Class DataGridPushPinColumn
                     g.FillRectangle(bkBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
-                m.ReleaseMutex()
             End If
+            m.ReleaseMutex()
         End If
+        bkBrush.Dispose()
     End Sub
 
 
@@ -166,9 +167,10 @@ Public Class DataGridPushPinColumn
                     g.FillRectangle(bkBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
-                m.ReleaseMutex()
             End If
+            m.ReleaseMutex()
         End If
+        bkBrush.Dispose()
     End Sub
 
 
@@ -211,8 +213,8 @@ Public Class DataGridPushPinColumn
                     g.FillRectangle(BackBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
-                m.ReleaseMutex()
             End If
+            m.ReleaseMutex()
         End If
     End Sub
 

@@ -62,7 +62,7 @@ Namespace DataGridEx
 
 
         Protected Overrides Function Commit(ByVal dataSource As System.Windows.Forms.CurrencyManager, ByVal rowNum As Integer) As Boolean
-            MyBase.Commit(dataSource, rowNum)
+            Commit = MyBase.Commit(dataSource, rowNum)
             ' Focus goes back to the grid before the button is hidden, so focus is not left on an
             ' invisible control.
             If m_Button.Focused Then
@@ -70,8 +70,8 @@ Namespace DataGridEx
             End If
             m_Button.Visible = False
             Me.Invalidate()
-            ' Reports success whatever the base Commit returned.
-            Return True
+            ' Reports what the base Commit returned: False when the text could not be stored.
+            Return Commit
         End Function
 
         Protected Overrides Sub ConcedeFocus()
