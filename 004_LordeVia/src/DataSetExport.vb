@@ -30,6 +30,7 @@ Public Class DataSetExport
             Catch ex As Exception
                 ' Wraps the failure so callers get one message, with the cause kept as
                 ' InnerException.
+                sfd.Dispose()
                 Throw New Exception("报表导出时发生错误!!!", ex)
             End Try
         End If
@@ -60,7 +61,7 @@ Public Class DataSetExport
         sw.WriteLine("<html>")
         sw.WriteLine("<head>")
         sw.WriteLine("<title>")
-        sw.WriteLine(ds.DataSetName)
+        sw.WriteLine(System.Web.HttpUtility.HtmlEncode(ds.DataSetName))
         sw.WriteLine("</title>")
         ' StreamWriter writes UTF-8 by default, which matches this declared charset.
         sw.WriteLine("<meta http-equiv=""Content-Type"" content=""text/html; charset=UTF-8"">")
@@ -76,14 +77,14 @@ Public Class DataSetExport
             sw.WriteLine("<table border=1>")
             sw.WriteLine("<tr>")
             For col = 0 To ds.Tables(table).Columns.Count - 1
-                sw.Write("<td>{0}</td>", ds.Tables(table).Columns(col).ColumnName)
+                sw.Write("<td>{0}</td>", System.Web.HttpUtility.HtmlEncode(ds.Tables(table).Columns(col).ColumnName))
             Next
             sw.WriteLine("</tr>")
 
             For row = 0 To ds.Tables(table).Rows.Count - 1
                 sw.WriteLine("<tr>")
                 For col = 0 To ds.Tables(table).Columns.Count - 1
-                    t = ds.Tables(table).Rows(row)(col).ToString
+                    t = System.Web.HttpUtility.HtmlEncode(ds.Tables(table).Rows(row)(col).ToString)
                     ' An empty cell gets a non-breaking space so its border is still drawn.
                     sw.Write("<td>{0}</td>", IIf(t = "", "&nbsp;", t))
                 Next

@@ -43,6 +43,24 @@ Public Class DataSetExportTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ExportHtml_writes_markup_characters_as_text()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "dsexport" & Guid.NewGuid().ToString("N") & ".htm")
+        Dim ds As New DataSet("R&D")
+        Dim t As DataTable = ds.Tables.Add("T")
+        t.Columns.Add("<份数>")
+        t.Rows.Add("鱼 & 肉 <b>")
+        Try
+            DataSetExport.ExportHtml(file, ds)
+            Dim html As String = IO.File.ReadAllText(file, System.Text.Encoding.UTF8)
+            Assert.Contains("R&amp;D", html)
+            Assert.Contains("<td>&lt;份数&gt;</td>", html)
+            Assert.Contains("<td>鱼 &amp; 肉 &lt;b&gt;</td>", html)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
     Private Shared Function CountOf(ByVal text As String, ByVal part As String) As Integer
         Return (text.Length - text.Replace(part, "").Length) \ part.Length
     End Function
