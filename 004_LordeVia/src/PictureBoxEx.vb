@@ -91,6 +91,8 @@ Public Class PictureBoxEx
         Me.PictureBox2.Left = CInt((Me.PictureBox1.Width - Me.PictureBox2.Width) / 2)
         Me.PictureBox2.Top = CInt((Me.PictureBox1.Height - Me.PictureBox2.Height) / 2)
         Me.PictureBox2.BorderStyle = System.Windows.Forms.BorderStyle.None 'PictureBox2无边框
+        ' A loaded picture is fitted to the new size again.
+        If Me.PictureBox2.Image IsNot Nothing Then Me.AutoAlignImage(Me.PictureBox2.Image)
     End Sub
 #End Region
 
@@ -102,8 +104,12 @@ Public Class PictureBoxEx
         Dim opf As New OpenFileDialog()
         opf.Filter = "图片文件(*.jpg;*.bmp;*.gif;*.ico)|*.jpg;*.bmp;*.gif;*.ico"
         If opf.ShowDialog() = DialogResult.OK Then
-            Me.AutoAlignImage(System.Drawing.Image.FromFile(opf.FileName))
-            RaiseEvent ImageChange(Me, Me.PictureBox2.Image)
+            Try
+                Me.AutoAlignImage(System.Drawing.Image.FromFile(opf.FileName))
+                RaiseEvent ImageChange(Me, Me.PictureBox2.Image)
+            Catch ex As Exception
+                MessageBox.Show("导入图片时发生错误,错误信息为:" + ex.Message, "导入图片", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            End Try
         End If
         opf.Dispose()
     End Sub
@@ -130,6 +136,7 @@ Public Class PictureBoxEx
             End If
             sf.Dispose()
         Catch ex As Exception
+            sf.Dispose()
             MessageBox.Show("保存文件时发生错误,错误信息为:" + ex.Message, "保存文件", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End Try
@@ -167,9 +174,8 @@ Public Class PictureBoxEx
         ' The image is shrunk only if it exceeds the outer box less a 2-pixel margin on each side.
         ' Smaller images stay at their natural size and are only centred.
         If (Me.PictureBox2.Width > Me.PictureBox1.Width - 4) Or (Me.PictureBox2.Height > Me.PictureBox1.Height - 4) Then
-            ' Fit to width when the image is landscape and its scaled height still fits. Otherwise
-            ' fit to height.
-            If (Me.PictureBox2.Width > Me.PictureBox2.Height) And ((Me.PictureBox2.Height * Me.PictureBox1.Width / Me.PictureBox2.Width) < Me.PictureBox1.Height) Then
+            ' Fit to width when the scaled height still fits. Otherwise fit to height.
+            If (Me.PictureBox2.Height * Me.PictureBox1.Width / Me.PictureBox2.Width) < Me.PictureBox1.Height Then
                 Me.PictureBox2.Left = 2
                 ' The height must be computed before the width is overwritten, because it uses the
                 ' original width. For example, with an outer box of 300x200 and an image of
@@ -211,8 +217,8 @@ Public Class PictureBoxEx
             OpenFile.Title = "选择扫描图片程序"
             OpenFile.Filter = "应用程序|*.exe"
             If OpenFile.ShowDialog = DialogResult.OK Then
-                ' Writing the field directly means ScanProgramPathChange is not raised here.
-                _ScanProgramPath = OpenFile.FileName
+                ' Set through the property, so ScanProgramPathChange lets the host keep the path.
+                Me.ScanProgramPath = OpenFile.FileName
                 Shell(ControlChars.Quote & _ScanProgramPath & ControlChars.Quote, AppWinStyle.NormalFocus)
             End If
         End If
@@ -232,6 +238,8 @@ Public Class PictureBoxEx
             AddHandler pd.PrintPage, AddressOf pd_PrintPage
             pd.Print()
         End If
+        printDialog1.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' 粘贴图片

@@ -30,8 +30,8 @@ Public Class PictureBoxExTests
         Return bmp
     End Function
 
-    ''' <summary>Answers a file dialog: type list entry, full path, OK button.</summary>
-    Private Shared Function AnswerFileDialog(ByVal typeIndex As Integer, ByVal fileName As String, ByVal okText As String) As DialogDriver
+    ''' <summary>Answers a file dialog: type list entry, full path, OK button; beforeOk runs just before OK.</summary>
+    Private Shared Function AnswerFileDialog(ByVal typeIndex As Integer, ByVal fileName As String, ByVal okText As String, Optional ByVal beforeOk As Action = Nothing) As DialogDriver
         Return New DialogDriver(
             Sub(f As Form)
                 Dim boxes As New List(Of ComboBox)
@@ -41,6 +41,7 @@ Public Class PictureBoxExTests
                                End Function)
                 boxes.Find(Function(c) c.Text.Contains("(*.")).SelectedIndex = typeIndex
                 boxes.Find(Function(c) c.Text = "").Text = fileName
+                If beforeOk IsNot Nothing Then beforeOk()
                 FindButton(f, okText).PerformClick()
             End Sub)
     End Function
@@ -73,6 +74,52 @@ Public Class PictureBoxExTests
         Finally
             box.FindForm().Close()
             Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Import_of_a_damaged_file_warns_and_keeps_the_picture()
+        Dim box As PictureBoxEx = NewBox()
+        Dim bad As String = Path.Combine(Path.GetTempPath(), "pbx" & Guid.NewGuid().ToString("N") & ".jpg")
+        File.WriteAllText(bad, "not a picture")
+        Dim warning As DialogDriver = Nothing
+        Try
+            box.Image = RedImage(60, 30)
+            Dim picture As Image = box.Image
+            ' The warning opens once the file dialog has been answered.
+            Dim driver As DialogDriver = AnswerFileDialog(0, bad, "Open", Sub() warning = New DialogDriver(Sub(m) FindButton(m, "OK").PerformClick()))
+            Menu(box).MenuItems(1).PerformClick()
+            driver.Check()
+            Assert.NotNull(warning)
+            warning.Check()
+            Assert.Same(picture, box.Image)
+        Finally
+            box.FindForm().Close()
+            File.Delete(bad)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub A_portrait_picture_in_a_narrow_box_fits_its_width()
+        Dim box As PictureBoxEx = NewBox()
+        Try
+            box.Size = New Size(100, 200)
+            box.Image = RedImage(150, 200)
+            Assert.Equal(New Rectangle(2, 36, 96, 129), Shown(box).Bounds)
+        Finally
+            box.FindForm().Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub A_fitted_picture_is_fitted_again_when_the_box_is_resized()
+        Dim box As PictureBoxEx = NewBox()
+        Try
+            box.Image = RedImage(600, 300)
+            box.Size = New Size(400, 300)
+            Assert.Equal(New Rectangle(2, 52, 396, 196), Shown(box).Bounds)
+        Finally
+            box.FindForm().Close()
         End Try
     End Sub
 
