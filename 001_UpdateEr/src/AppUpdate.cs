@@ -129,7 +129,7 @@ namespace UpdateEr
 		}
 		private static string GetLocalPath(string fileName)
 		{
-			string baseDir = Path.GetFullPath(Directory.GetCurrentDirectory());
+			string baseDir = Path.GetFullPath(Application.StartupPath);
 			if(!baseDir.EndsWith(Path.DirectorySeparatorChar.ToString()))
 				baseDir += Path.DirectorySeparatorChar;
 			string fullPath = Path.GetFullPath(Path.Combine(baseDir, fileName));

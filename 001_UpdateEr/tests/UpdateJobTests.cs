@@ -28,7 +28,7 @@ namespace UpdateEr.Tests
 		}
 
 		[Fact]
-		public void Update_downloads_the_listed_files_but_UPDATE_EXE_and_starts_QUATEVIO()
+		public void Update_downloads_the_listed_files_but_UPDATE_EXE_into_its_folder_and_starts_QUATEVIO()
 		{
 			string root = Path.Combine(Path.GetTempPath(), "updjob" + Guid.NewGuid().ToString("N"));
 			string server = Path.Combine(root, "server"), program = Path.Combine(root, "program"), work = Path.Combine(root, "work");
@@ -63,9 +63,11 @@ namespace UpdateEr.Tests
 				}
 				var updater = Start("mono", "\"" + Path.Combine(program, "UpdateEr.exe") + "\"", work);
 				Assert.True(updater.WaitForExit(60000), "the updater did not exit");
-				Assert.Equal("first file", File.ReadAllText(Path.Combine(work, "A.txt")));
-				Assert.Equal("second file", File.ReadAllText(Path.Combine(work, "B.txt")));
-				Assert.False(File.Exists(Path.Combine(work, "UPDATE.EXE")));
+				// Into its own folder, beside the QUATEVIO.exe it starts, whatever the working folder.
+				Assert.Equal("first file", File.ReadAllText(Path.Combine(program, "A.txt")));
+				Assert.Equal("second file", File.ReadAllText(Path.Combine(program, "B.txt")));
+				Assert.False(File.Exists(Path.Combine(program, "UPDATE.EXE")));
+				Assert.Empty(Directory.GetFiles(work));
 				for (int i = 0; i < 50 && !(File.Exists(started) && new FileInfo(started).Length > 0); i++)
 					Thread.Sleep(100);
 				Assert.True(File.Exists(started), "QUATEVIO.exe was not started");
