@@ -75,6 +75,7 @@ namespace UpdateEr
 			{ 
 				if (sw != null)
 					sw.Close();         
+				throw;
 			}
 			finally
 			{

@@ -27,6 +27,13 @@ namespace UpdateEr.Tests
 		}
 
 		[Fact]
+		public void Settings_that_cannot_be_written_are_not_taken_as_saved()
+		{
+			string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "System.Config");
+			Assert.Throws<DirectoryNotFoundException>(() => XmlTableStore.SaveDataTableToXML(XmlTableStore.ConfigTable(), path));
+		}
+
+		[Fact]
 		public void Encode_then_DeCode_gives_the_text_back_and_a_wrong_key_does_not()
 		{
 			string secret = Public.Encode("MessAlert", "口令 pass-1");
