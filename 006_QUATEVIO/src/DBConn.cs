@@ -409,6 +409,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
+				Public.conn.Close();
 				tag = eee.Message.ToString();
 			}
 			return tag;
@@ -468,6 +469,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
+				Public.conn.Close();
 				return eee.Message.ToString();
 			}
 		}
@@ -522,8 +524,14 @@ namespace QUATEVIO
 			conn.Open();
 			SqlDataAdapter da = new SqlDataAdapter(info[4].ToString(),conn);
 			DataSet ds = new DataSet();
-			da.Fill(ds,"u");
-			conn.Close();
+			try
+			{
+				da.Fill(ds,"u");
+			}
+			finally
+			{
+				conn.Close();
+			}
 			return ds;
 		}
 

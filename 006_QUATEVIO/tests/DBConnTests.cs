@@ -1,6 +1,8 @@
 using System;
 using System.Data;
+using System.Globalization;
 using System.Linq;
+using System.Threading;
 using UpdateEr;
 using Xunit;
 
@@ -29,7 +31,12 @@ namespace QUATEVIO.Tests
 			Assert.Equal("10.0.0.1", today.Rows[0]["doIP"]);
 			Assert.Equal(new[] { "003" }, Meals(DBConn.GetDaySelected(user, Today.AddDays(-1))));
 
-			Assert.Equal("OK", DBConn.DeleteSelected("", "", user, "", ""));
+			CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+			Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US"); // its dates ("12:00:00 AM 23:59:59") the server does not take
+			try { Assert.NotEqual("OK", DBConn.DeleteSelected("", "", user, "", "")); }
+			finally { Thread.CurrentThread.CurrentCulture = culture; }
+			Assert.Equal(new[] { "001", "002" }, Meals(DBConn.GetTodaySelected(user)));
+			Assert.Equal("OK", DBConn.DeleteSelected("", "", user, "", "")); // the failed one left the connection closed
 			Assert.Empty(DBConn.GetTodaySelected(user).Rows);
 			Assert.Equal(new[] { "003" }, Meals(DBConn.GetDaySelected(user, Today.AddDays(-1))));
 		}
@@ -108,6 +115,7 @@ namespace QUATEVIO.Tests
 			string user = Db.NewUser("孙七"), ip = "10.9." + Db.Run.Substring(1, 8);
 			Assert.Equal("OK", DBConn.SaveUserIP(user, ip));
 			Assert.Equal("OK", DBConn.SaveUserIP(user, ip));
+			Assert.NotEqual("OK", DBConn.SaveUserIP(user + new string('x', 100), ip)); // too long for userName: the server's error comes back
 			DataRow row = DBConn.UsersIPs(user, "").Tables[0].Rows.Cast<DataRow>().Single();
 			Assert.Equal(user, DBConn.UsersForIP(ip).Rows.Cast<DataRow>().Single()["userName"]);
 			Assert.Single(DBConn.UsersIPs("", ip).Tables[0].Rows);
