@@ -97,7 +97,7 @@ namespace UpdateEr
 
 				for(int i=0;i<split.Length;i++){
 					string curFileName=split[i].ToString();
-					this.label2.Text="正在更新："+ curFileName ;
+					this.Invoke((MethodInvoker)delegate { this.label2.Text="正在更新："+ curFileName ; });
 					if(curFileName!="" && !curFileName.ToUpper().Equals("UPDATE.EXE")){
 						string url = host + "/" + split[i].ToString();
 						WebClient client = new WebClient();

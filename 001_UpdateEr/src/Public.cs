@@ -242,7 +242,10 @@ namespace UpdateEr
 					myTableStyle.BackColor=Color.White;
 				}
 				else
+				{
 					myTableStyle=dataGrid.TableStyles[0];
+					myTableStyle.GridColumnStyles.Clear();
+				}
 				myTableStyle.PreferredRowHeight = 22;
 				try
 				{
@@ -291,7 +294,8 @@ namespace UpdateEr
 						dataGridTextBoxColumn.TextBox.BackColor=Color.White;
 						myTableStyle.GridColumnStyles.Add(dataGridTextBoxColumn);
 					} 
-					dataGrid.TableStyles.Add(myTableStyle);
+					if(!dataGrid.TableStyles.Contains(myTableStyle))
+						dataGrid.TableStyles.Add(myTableStyle);
 				}
 				catch(Exception error)
 				{
