@@ -97,7 +97,7 @@ namespace UpdateEr
 
 				for(int i=0;i<split.Length;i++){
 					string curFileName=split[i].ToString();
-					this.label2.Text="正在更新："+ curFileName ;
+					this.Invoke((MethodInvoker)delegate { this.label2.Text="正在更新："+ curFileName ; });
 					if(curFileName!="" && !curFileName.ToUpper().Equals("UPDATE.EXE")){
 						string url = host + "/" + split[i].ToString();
 						WebClient client = new WebClient();
@@ -129,7 +129,7 @@ namespace UpdateEr
 		}
 		private static string GetLocalPath(string fileName)
 		{
-			string baseDir = Path.GetFullPath(Directory.GetCurrentDirectory());
+			string baseDir = Path.GetFullPath(Application.StartupPath);
 			if(!baseDir.EndsWith(Path.DirectorySeparatorChar.ToString()))
 				baseDir += Path.DirectorySeparatorChar;
 			string fullPath = Path.GetFullPath(Path.Combine(baseDir, fileName));
