@@ -426,9 +426,12 @@ Partial Public Class ReportDocument
 
                                     '判断新列是否存在
                                     '在不存在时生成,否则取得新列名
-                                    If strAll.IndexOf("," & mStr01 & ",") < 0 Then
+                                    ' strAll holds "name=column" for this pair, so a name renamed
+                                    ' on a clash is found again under the name it came from.
+                                    If strAll.IndexOf("," & mStr01 & "=") < 0 Then
                                         '生成列名,查找一个不重名的列
                                         idx001 = 0
+                                        strNewCol = mStr01
                                         Do
                                             If strAllName.IndexOf("," & mStr01 & ",") < 0 Then
                                                 Exit Do
@@ -440,7 +443,7 @@ Partial Public Class ReportDocument
                                             ' pivot column names stay unique across all pairs.
                                             mStr01 = mStr01 & idx001.ToString
                                         Loop
-                                        strAll = strAll + mStr01 & ","
+                                        strAll = strAll + strNewCol & "=" & mStr01 & ","
                                         strAllName = strAllName + mStr01 & ","
                                         newCol = New DataColumn
                                         ' The new column takes the value field's type and its
@@ -483,9 +486,9 @@ Partial Public Class ReportDocument
                                         mGridTotalFields = mGridTotalFields & IIf(Len(mGridTotalFields) = 0, "", ",") & mStr01
                                         strNewCol = mStr01
                                     Else
-                                        intPos = strAll.IndexOf("," & mStr01)
+                                        intPos = strAll.IndexOf("," & mStr01 & "=")
                                         ' Mended: the count 1 was missing (see the NewFieldCode step).
-                                        KhSubstr(strAll.Substring(intPos + 1), ",", strNewCol, 1)
+                                        KhSubstr(strAll.Substring(intPos + Len(mStr01) + 2), ",", strNewCol, 1)
                                     End If
 
                                     .Rows(iRow).Item(strNewCol) = .Rows(iRow).Item(GridRowToColFieldA(iCol + 1))
@@ -501,14 +504,14 @@ Partial Public Class ReportDocument
                             idx1 = -1
                             For iLen = 0 To GridPrintFieldA.Length - 1
                                 '如果新列可打印
-                                If strAll.IndexOf("," & GridPrintFieldA(iLen) & ",") >= 0 Then
+                                If strAll.IndexOf("=" & GridPrintFieldA(iLen) & ",") >= 0 Then
                                     idx0 = iLen
                                     Exit For
                                 End If
                             Next iLen
                             For iLen = GridPrintFieldA.Length - 1 To 0 Step -1
                                 '如果新列可打印
-                                If strAll.IndexOf("," & GridPrintFieldA(iLen) & ",") >= 0 Then
+                                If strAll.IndexOf("=" & GridPrintFieldA(iLen) & ",") >= 0 Then
                                     idx1 = iLen
                                     Exit For
                                 End If

@@ -74,6 +74,31 @@ Public Class ReportDocumentRuleTests
     End Sub
 
     <Fact>
+    Public Sub Row_to_column_gives_each_category_value_one_column_in_each_pair()
+        ' Two pairs on 金额: 甲's A also names a column in 乙's pair, and 甲's AB comes before A.
+        Dim table As New DataTable()
+        table.Columns.Add("名", GetType(String))
+        table.Columns.Add("甲", GetType(String))
+        table.Columns.Add("乙", GetType(String))
+        table.Columns.Add("金额", GetType(Decimal))
+        table.Rows.Add("一", "AB", "X", 1D)
+        table.Rows.Add("二", "A", "A", 2D)
+        table.Rows.Add("三", "A", "A", 3D)
+        Dim rd As New ReportDocument(table)
+        rd.PaperCols = 1
+        rd.GridSelectStyle = "金额=Amt"
+        rd.GridTotalFields = "金额"
+        rd.GridIsSumTotal = False
+        rd.GridRowToColFields = "甲,金额,乙,金额"
+        Dim t As DataTable = rd.GetReportTable()
+        Dim cells As Func(Of String, String()) = Function(c) t.Rows.Cast(Of DataRow)().Select(Function(r) r(c).ToString()).ToArray()
+        Assert.Equal({"名", "AmtA", "AmtAB", "Amt", "AmtA1", "AmtX"}, t.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName))
+        Assert.Equal({"", "2", "3"}, cells("AmtA"))
+        Assert.Equal({"1", "", ""}, cells("AmtAB"))
+        Assert.Equal({"", "2", "3"}, cells("AmtA1"))
+    End Sub
+
+    <Fact>
     Public Sub Empty_columns_and_rows_are_left_out_when_asked()
         Dim table As DataTable = StaffTable(6)
         table.Columns.Add("备注", GetType(String))
