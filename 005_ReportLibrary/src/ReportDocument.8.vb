@@ -702,8 +702,8 @@ Partial Public Class ReportDocument
                                         For iCol1 = 0 To 100
                                             ' Clashing names get a counter appended to the already
                                             ' extended name, "X" to "X1" to "X12". The check uses
-                                            ' the unpadded name.
-                                            If .Columns.IndexOf(arrStr(0)) < 0 Then Exit For
+                                            ' the unpadded name and the padded one, the column's.
+                                            If .Columns.IndexOf(arrStr(0)) < 0 AndAlso .Columns.IndexOf(arrStr(0).PadLeft(strLen)) < 0 Then Exit For
                                             arrStr(0) = arrStr(0) & (iCol1 + 1).ToString
                                         Next
                                         newCol = New DataColumn

@@ -65,9 +65,10 @@ Public Class ReportDocumentRuleTests
         Dim rd As ReportDocument = StaffReport(StaffTable(6))
         rd.GridSelectStyle &= ",姓名.Index=1,金额.Index=2"
         rd.GridIsRowAutoNumber = True
-        rd.GridAdjunctFields = "签名:6"
-        Dim t As DataTable = rd.GetReportTable()
-        Assert.Equal({"序号", "Name", "Amount", "Dept", "Team", "Date", "    签名"}, t.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName))
+        rd.GridAdjunctFields = "签名:6,签名:6"
+        Dim t As DataTable = Nothing
+        Assert.Empty(MessagesDuring(Sub() t = rd.GetReportTable()))
+        Assert.Equal({"序号", "Name", "Amount", "Dept", "Team", "Date", "    签名", "   签名1"}, t.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName))
         Assert.Equal({"1", "2", "3", "4", "5", "6"}, t.Rows.Cast(Of DataRow)().Select(Function(r) r("序号").ToString()))
         Assert.Equal(StaffName(1), t.Rows(0)("Name"))
         Assert.All(t.Rows.Cast(Of DataRow)(), Sub(r) Assert.True(IsDBNull(r("    签名"))))
