@@ -541,19 +541,22 @@ Partial Public Class ReportDocument
     ''' 摧毁类
     ''' </summary>
     ''' <remarks></remarks>
-    Protected Overloads Sub Dispose(ByVal disposing As Boolean)
-        ' Everything is released whatever the value of disposing, and any exception is swallowed.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' Everything is released when Dispose is called (not from the finalizer, which passes
+        ' False), and any exception is swallowed.
         Try
-            If AddedButtonsImageList IsNot Nothing Then AddedButtonsImageList.Dispose()
-            If components IsNot Nothing Then components.Dispose()
-            If pdlg IsNot Nothing Then pdlg.Dispose()
-            ' The tables held by this document are disposed here. A table assigned to TabPaper is
-            ' owned by the document from then on, so the caller must not use it after Dispose.
-            If _PageTable IsNot Nothing Then _PageTable.Dispose()
-            If mPageTable IsNot Nothing Then mPageTable.Dispose()
-            If _PageImage IsNot Nothing Then _PageImage.Dispose()
-            If _tabPaper IsNot Nothing Then _tabPaper.Dispose()
-            If _PageParameterTable IsNot Nothing Then _PageParameterTable.Dispose()
+            If disposing Then
+                If AddedButtonsImageList IsNot Nothing Then AddedButtonsImageList.Dispose()
+                If components IsNot Nothing Then components.Dispose()
+                If pdlg IsNot Nothing Then pdlg.Dispose()
+                ' The tables held by this document are disposed here. A table assigned to TabPaper is
+                ' owned by the document from then on, so the caller must not use it after Dispose.
+                If _PageTable IsNot Nothing Then _PageTable.Dispose()
+                If mPageTable IsNot Nothing Then mPageTable.Dispose()
+                If _PageImage IsNot Nothing Then _PageImage.Dispose()
+                If _tabPaper IsNot Nothing Then _tabPaper.Dispose()
+                If _PageParameterTable IsNot Nothing Then _PageParameterTable.Dispose()
+            End If
             MyBase.Dispose(disposing)
             System.GC.SuppressFinalize(Me)
         Catch ex As Exception

@@ -46,6 +46,9 @@ Public Class ReportDocumentJobTests
                    tips.AddRange(bar.Buttons.Cast(Of ToolBarButton)().Select(Function(b) b.ToolTipText))
                End Sub)
         Assert.Equal({"页面设置", "项目设置", "过滤条件", "", "输出到文件"}, tips.Skip(tips.Count - 5))
+        ' Dispose releases the dialog with the rest.
+        rd.Dispose()
+        Assert.True(pv.Form.IsDisposed)
     End Sub
 
     <Fact>
