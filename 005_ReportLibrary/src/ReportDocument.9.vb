@@ -532,13 +532,14 @@ Partial Public Class ReportDocument
                 Exit Sub
             End If
         Next
-        ' Without a match, each installed printer is set in turn, so the last one listed stays
-        ' selected.
+        ' Without a match, each installed printer is set in turn until the valid default one is
+        ' selected; without such a printer the last one listed stays selected.
         For Each strPrinterName1 In System.Drawing.Printing.PrinterSettings.InstalledPrinters
             Me.PrinterName = strPrinterName1
-            If Me.PrinterSettings.IsValid AndAlso Me.PrinterSettings.IsDefaultPrinter Then
-            End If
             Me.PrinterSettings.PrinterName = strPrinterName1
+            If Me.PrinterSettings.IsValid AndAlso Me.PrinterSettings.IsDefaultPrinter Then
+                Exit For
+            End If
         Next
     End Sub
 #End Region
