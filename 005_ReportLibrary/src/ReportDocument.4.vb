@@ -213,6 +213,8 @@ Partial Public Class ReportDocument
       IsMorePages = PrintOut(ImageGraphics)
       ' Each sheet is saved before the loop checks for more, so the last sheet is written too.
       ImageBitmap.Save(strFileName & "_" & "第" & PaperNumberCurrent + 1 & "张" & ".jpg")
+      ImageGraphics.Dispose()
+      ImageBitmap.Dispose()
 
       If Not IsMorePages Then Exit Do
     Loop
