@@ -242,11 +242,13 @@ Partial Public Class ReportDocument
             frmPage.ShowDialog()
             ' Only an OK result re-renders the preview.
             If frmPage.DialogResult = DialogResult.OK Then RePreview()
+            frmPage.Dispose()
         ElseIf e.Button.ToolTipText = "项目设置" Then
             Dim frmField As New FrmReportField
             frmField.pd = Me
             frmField.ShowDialog()
             If frmField.DialogResult = DialogResult.OK Then RePreview()
+            frmField.Dispose()
         ElseIf e.Button.ToolTipText = "过滤条件" Then
             Dim frmFind As New FrmFieldFind
             Dim tabField As New DataTable
@@ -299,6 +301,7 @@ Partial Public Class ReportDocument
                 GridPrintWhere = frmFind.ReturnSql
                 RePreview()
             End If
+            frmFind.Dispose()
         ElseIf e.Button.ToolTipText = "输出到文件" Then
             Dim intCol, intPage, intWidth As Integer
             ' Papers needed, rounded up: for example 10 pages split into 2 slices each gives 20
