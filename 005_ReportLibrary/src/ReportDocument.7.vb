@@ -232,7 +232,7 @@ Partial Public Class ReportDocument
                                 GridPrintFieldA, GridPrintFieldTitleA,
                                 GridColumnDataType, GridColumnAlign, GridColumnDataDec, GridColumnIsFormat,
                                 GridColumnIsNoRowLine, GridColumnHeaderWidth, GridColumnOptimizationWidth,
-                                GridColumnContentWidth, GridColumnMaxLength, FontGrid, pdlg.CreateGraphics(),
+                                GridColumnContentWidth, GridColumnMaxLength, FontGrid, g,
                                 mGridSelectStyle)
                 ReDim GridColumnPrintWidth(GridPrintFieldA.Length - 1 + 1 - 1)
             End If
@@ -254,11 +254,11 @@ Partial Public Class ReportDocument
             Dim strSpLine() As Char = {","c}
             PageNameA = PageName.Split(strSpLine)
 
-            mFontHeightTitle = Math.Round(FontTitle.GetHeight(pdlg.CreateGraphics))
-            mFontHeightSubTitle = Math.Round(FontSubTitle.GetHeight(pdlg.CreateGraphics))
-            mFontHeightHeader = Math.Round(FontHeader.GetHeight(pdlg.CreateGraphics))
-            mFontHeightGrid = Math.Round(FontGrid.GetHeight(pdlg.CreateGraphics))
-            mFontHeightFooter = Math.Round(FontFooter.GetHeight(pdlg.CreateGraphics))
+            mFontHeightTitle = Math.Round(FontTitle.GetHeight(g))
+            mFontHeightSubTitle = Math.Round(FontSubTitle.GetHeight(g))
+            mFontHeightHeader = Math.Round(FontHeader.GetHeight(g))
+            mFontHeightGrid = Math.Round(FontGrid.GetHeight(g))
+            mFontHeightFooter = Math.Round(FontFooter.GetHeight(g))
             mRowHeightTitle = Math.Round(mFontHeightTitle * RowHeightMTitle)
             mRowHeightSubTitle = Math.Round(mFontHeightSubTitle * RowHeightMSubTitle)
             mRowHeightHeader = Math.Round(mFontHeightHeader * RowHeightMHeader)
@@ -520,6 +520,7 @@ Partial Public Class ReportDocument
             Loop
             ' An empty table is still allowed when the height is too small.
             If GridPrintRows < 3 AndAlso mPageTable.Rows.Count > 0 Then
+                pdlg.Cursor = Cursors.Default
                 MessageBox.Show("由于设置纸张高度太小，不够高度打印表格内容:", "打印", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
@@ -743,8 +744,11 @@ Partial Public Class ReportDocument
         Catch ex As System.Exception
             ' Any failure during preparation is shown to the user and ends in False, so no preview
             ' is built.
+            pdlg.Cursor = Cursors.Default
             MessageBox.Show("打印分页初始化发生错误,错误信息:" & ex.Message & vbLf & ex.StackTrace, "打印", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
+        Finally
+            g.Dispose()
         End Try
     End Function
 

@@ -743,6 +743,7 @@ Partial Public Class ReportDocument
         Catch Ex As Exception
             ' Any failure shows the message and stack trace and returns False. mPageTable keeps
             ' whatever was built so far.
+            pdlg.Cursor = Cursors.Default
             System.Windows.Forms.MessageBox.Show("打印数据初始化发生错误,错误信息:" & Ex.Message & vbLf & Ex.StackTrace, "打印", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End Try
