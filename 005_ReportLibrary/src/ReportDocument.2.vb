@@ -505,7 +505,7 @@ Partial Public Class ReportDocument
                     J = Math.Max(ColumnHeaderWidth(K), ColumnContentWidth(K))
 
                     '按内容调整
-                    If ",Int32,Single,Decimal,DateTime,Boolean,".IndexOf("," & ColumnDataType(K) & ",") >= 0 Then
+                    If ",Int16,Int32,Int64,Single,Double,Decimal,DateTime,Boolean,".IndexOf("," & ColumnDataType(K) & ",") >= 0 Then
                         '如果宽度设置为按内容调整或智能调整,并且字段类型为数字的时候或时间类型
                         ColumnHeaderWidth(K) = J : ColumnOptimizationWidth(K) = ColumnContentWidth(K)
                     Else
