@@ -133,7 +133,7 @@ Partial Public Class ReportDocument
                     If strExt1.ToLower = "eml" Then
                         ' A mail export writes an .htm file instead. The mail client is opened
                         ' afterwards and the file has to be attached by hand.
-                        strFileName = strFileName.Replace(".eml", ".htm")
+                        strFileName = strFileName.Substring(0, strFileName.Length - Len(strExt1)) + "htm"
                     End If
                     Dim aFile As New System.IO.FileStream(strFileName, IO.FileMode.Create, IO.FileAccess.Write)
                     Dim aBuffer As New System.IO.BufferedStream(aFile)
@@ -160,7 +160,7 @@ Partial Public Class ReportDocument
                     sWrite.WriteLine("<table border=1>")
                     sWrite.WriteLine("<tr>")
                     For i = 0 To dsReport.Tables(0).Columns.Count - 1
-                        sWrite.Write("<td>{0}</td>", dsReport.Tables(0).Columns(i).ColumnName)
+                        sWrite.Write("<td>{0}</td>", dsReport.Tables(0).Columns(i).ColumnName.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;"))
                     Next
                     sWrite.WriteLine("</tr>")
                     For i = 0 To dsReport.Tables(0).Rows.Count - 1
@@ -173,7 +173,7 @@ Partial Public Class ReportDocument
                                 strSystemName = strSystemName.Substring(0, Len(strSystemName) - 8)
                             End If
                             ' Empty cells get &nbsp; so the table still draws their borders.
-                            sWrite.Write("<td>{0}</td>", IIf(strSystemName = "", "&nbsp;", strSystemName))
+                            sWrite.Write("<td>{0}</td>", IIf(strSystemName = "", "&nbsp;", strSystemName.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")))
                         Next
                         sWrite.WriteLine("</tr>")
                     Next
@@ -198,7 +198,7 @@ Partial Public Class ReportDocument
                         End If
                         Dim strCommand, strParam, strDirectory, strOpt As String
                         strOpt = "Open"
-                        strParam = "mailto:" + strExt + "?subject=" + mPageTitle + "(" + mPageSubTitle + ")&body=" + "报" + "表" + "," + "请" + "手" + "动" + "增" + "加" + "刚" + "才" + "保" + "存" + "的" + "文" + "件" + "作" + "为" + "附" + "件" + "."
+                        strParam = "mailto:" + strExt + "?subject=" + Uri.EscapeDataString(mPageTitle + "(" + mPageSubTitle + ")") + "&body=" + "报" + "表" + "," + "请" + "手" + "动" + "增" + "加" + "刚" + "才" + "保" + "存" + "的" + "文" + "件" + "作" + "为" + "附" + "件" + "."
                         strCommand = Nothing
                         strDirectory = Nothing
                         ' Opening a mailto: link starts the default mail handler with the subject
