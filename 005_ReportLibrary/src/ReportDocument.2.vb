@@ -242,11 +242,13 @@ Partial Public Class ReportDocument
             frmPage.ShowDialog()
             ' Only an OK result re-renders the preview.
             If frmPage.DialogResult = DialogResult.OK Then RePreview()
+            frmPage.Dispose()
         ElseIf e.Button.ToolTipText = "项目设置" Then
             Dim frmField As New FrmReportField
             frmField.pd = Me
             frmField.ShowDialog()
             If frmField.DialogResult = DialogResult.OK Then RePreview()
+            frmField.Dispose()
         ElseIf e.Button.ToolTipText = "过滤条件" Then
             Dim frmFind As New FrmFieldFind
             Dim tabField As New DataTable
@@ -299,6 +301,7 @@ Partial Public Class ReportDocument
                 GridPrintWhere = frmFind.ReturnSql
                 RePreview()
             End If
+            frmFind.Dispose()
         ElseIf e.Button.ToolTipText = "输出到文件" Then
             Dim intCol, intPage, intWidth As Integer
             ' Papers needed, rounded up: for example 10 pages split into 2 slices each gives 20
@@ -502,7 +505,7 @@ Partial Public Class ReportDocument
                     J = Math.Max(ColumnHeaderWidth(K), ColumnContentWidth(K))
 
                     '按内容调整
-                    If ",Int32,Single,Decimal,DateTime,Boolean,".IndexOf("," & ColumnDataType(K) & ",") >= 0 Then
+                    If ",Int16,Int32,Int64,Single,Double,Decimal,DateTime,Boolean,".IndexOf("," & ColumnDataType(K) & ",") >= 0 Then
                         '如果宽度设置为按内容调整或智能调整,并且字段类型为数字的时候或时间类型
                         ColumnHeaderWidth(K) = J : ColumnOptimizationWidth(K) = ColumnContentWidth(K)
                     Else
@@ -541,19 +544,22 @@ Partial Public Class ReportDocument
     ''' 摧毁类
     ''' </summary>
     ''' <remarks></remarks>
-    Protected Overloads Sub Dispose(ByVal disposing As Boolean)
-        ' Everything is released whatever the value of disposing, and any exception is swallowed.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' Everything is released when Dispose is called (not from the finalizer, which passes
+        ' False), and any exception is swallowed.
         Try
-            If AddedButtonsImageList IsNot Nothing Then AddedButtonsImageList.Dispose()
-            If components IsNot Nothing Then components.Dispose()
-            If pdlg IsNot Nothing Then pdlg.Dispose()
-            ' The tables held by this document are disposed here. A table assigned to TabPaper is
-            ' owned by the document from then on, so the caller must not use it after Dispose.
-            If _PageTable IsNot Nothing Then _PageTable.Dispose()
-            If mPageTable IsNot Nothing Then mPageTable.Dispose()
-            If _PageImage IsNot Nothing Then _PageImage.Dispose()
-            If _tabPaper IsNot Nothing Then _tabPaper.Dispose()
-            If _PageParameterTable IsNot Nothing Then _PageParameterTable.Dispose()
+            If disposing Then
+                If AddedButtonsImageList IsNot Nothing Then AddedButtonsImageList.Dispose()
+                If components IsNot Nothing Then components.Dispose()
+                If pdlg IsNot Nothing Then pdlg.Dispose()
+                ' The tables held by this document are disposed here. A table assigned to TabPaper is
+                ' owned by the document from then on, so the caller must not use it after Dispose.
+                If _PageTable IsNot Nothing Then _PageTable.Dispose()
+                If mPageTable IsNot Nothing Then mPageTable.Dispose()
+                If _PageImage IsNot Nothing Then _PageImage.Dispose()
+                If _tabPaper IsNot Nothing Then _tabPaper.Dispose()
+                If _PageParameterTable IsNot Nothing Then _PageParameterTable.Dispose()
+            End If
             MyBase.Dispose(disposing)
             System.GC.SuppressFinalize(Me)
         Catch ex As Exception
