@@ -91,16 +91,16 @@ Partial Public Class FrmReportField
                 End If
             End With
 
-        ElseIf (Me.TabSelect.SelectedIndex = Me.GetTabIndex("Field")) And (Me.grdField.CurrentRowIndex >= 0) And (Me.grdField.CurrentRowIndex < Me.tabField.Rows.Count - 1) Then
+        ElseIf (Me.TabSelect.SelectedIndex = Me.GetTabIndex("Field")) And (Me.grdField.CurrentRowIndex >= 0) And (Me.grdField.CurrentRowIndex < Me.tabField.DefaultView.Count - 1) Then
             Dim intFrom As Integer = Me.grdField.CurrentRowIndex
             Dim intTo As Integer = Me.grdField.CurrentRowIndex + 1
             If tabField.DefaultView.Item(intFrom).Row.Item("FieldGroup").ToString = tabField.DefaultView.Item(intTo).Row.Item("FieldGroup").ToString Then
                 Dim strOrderFrom As String = tabField.DefaultView.Item(intFrom).Row.Item("FieldOrder")
                 If tabField.DefaultView.Item(intFrom).Row.Item("FieldCheck").ToString.ToLower = "false" Then
                     '当前记录未选中时
-                    Do While intTo <= tabField.Rows.Count - 1
+                    Do While intTo <= tabField.DefaultView.Count - 1
                         rowTemp = tabField.DefaultView.Item(intTo).Row
-                        If intTo + 1 > tabField.Rows.Count - 1 OrElse tabField.DefaultView.Item(intTo + 1).Row.Item("FieldCheck").ToString.ToLower = "false" Then
+                        If intTo + 1 > tabField.DefaultView.Count - 1 OrElse tabField.DefaultView.Item(intTo + 1).Row.Item("FieldCheck").ToString.ToLower = "false" Then
                             '提前退出条件：下一行为待插入，或最后一行。
                             Exit Do
                         End If
@@ -132,7 +132,7 @@ Partial Public Class FrmReportField
                 intGroupToStar = intGroupFromStar + 1
 
                 '向下搜索分组末的下一行行号。
-                intGroupToEnd = tabField.Rows.Count - 1
+                intGroupToEnd = tabField.DefaultView.Count - 1
                 intGroupFromStar = intTo '始行号暂用下一分组的行号变量
                 Do While intGroupFromStar <= intGroupToEnd
                     ' The same boundary rule applies, measured against the group of the row below
@@ -168,7 +168,7 @@ Partial Public Class FrmReportField
             ' earlier in this dialog, so their RowState is no longer kept.
             tabField.AcceptChanges()
 
-        ElseIf Me.TabSelect.SelectedIndex = Me.GetTabIndex("RowToCol") AndAlso (Me.grdRowToCol.CurrentRowIndex >= 0) AndAlso (Me.grdRowToCol.CurrentRowIndex < Me.tabRowToCol.Rows.Count - 1) Then
+        ElseIf Me.TabSelect.SelectedIndex = Me.GetTabIndex("RowToCol") AndAlso (Me.grdRowToCol.CurrentRowIndex >= 0) AndAlso (Me.grdRowToCol.CurrentRowIndex < Me.tabRowToCol.DefaultView.Count - 1) Then
             Dim intTemp As Integer = Me.grdRowToCol.CurrentRowIndex
             With tabRowToCol.DefaultView.Item(intTemp).Row
                 rowTemp = tabRowToCol.DefaultView.Item(intTemp + 1).Row
@@ -284,7 +284,7 @@ Partial Public Class FrmReportField
                 intGroupFromStar = intTo + 1
 
                 '向下搜索分组末的下一行行号。
-                intGroupToEnd = tabField.Rows.Count - 1
+                intGroupToEnd = tabField.DefaultView.Count - 1
                 intTo = intFrom '始行号暂用上一分组的行号变量
                 Do While intTo <= intGroupToEnd
                     If ((Len(tabField.DefaultView.Item(intTo).Row.Item("FieldGroup").ToString) = 0) And (intTo > intFrom)) _

@@ -262,13 +262,16 @@ Public Class FrmReportFieldTests
                           Application.DoEvents()
                           Dim values As DataGrid = Grid(dlg, "grdRowToCol")
                           Assert.Equal({"销售部", "财务部", "后勤部"}, Column(values, "RowToColValue"))
-                          ClickCell(values, 2, "RowToColValue")
-                          Assert.Equal(2, values.CurrentRowIndex)
+                          ClickCell(values, 1, "RowToColValue")
+                          Assert.Equal(1, values.CurrentRowIndex)
                           Click(dlg, "CmdDel")
-                          Assert.Equal({"销售部", "财务部"}, Column(values, "RowToColValue"))
+                          Assert.Equal({"销售部", "后勤部"}, Column(values, "RowToColValue"))
+                          ' The row now last, moved down, stays last.
+                          Click(dlg, "cmdDown")
+                          Assert.Equal({"销售部", "后勤部"}, Column(values, "RowToColValue"))
                           Click(dlg, "CmdOk")
                       End Sub), "the preview was not drawn anew")
-                  Assert.Equal("部门:销售部,财务部", rd.RowToColValues)
+                  Assert.Equal("部门:销售部,后勤部", rd.RowToColValues)
               End Sub)
     End Sub
     ''' <summary>
@@ -343,6 +346,35 @@ Public Class FrmReportFieldTests
                                                      Click(dlg, "CmdOk")
                                                  End Sub))
         Assert.Equal("部门,姓名,日期,份数,金额", rd.GridPrintFields)
+    End Sub
+
+    <Fact>
+    Public Sub Fields_moved_after_a_deletion_stay_within_the_rows_listed()
+        Dim rd As ReportDocument = NewReport()
+        rd.GridSelectStyle &= ",日期.Group=时间,备注.Group=时间"
+        Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
+                                                     Dim fields As DataGrid = Grid(dlg, "grdField")
+                                                     fields.CurrentRowIndex = 1
+                                                     Click(dlg, "cmdUp")
+                                                     ClickCell(fields, 1, "FieldNameAs")
+                                                     Click(dlg, "CmdDel")
+                                                     ' The last row moved down stays last.
+                                                     fields.CurrentRowIndex = 4
+                                                     Click(dlg, "cmdDown")
+                                                     Assert.Equal({"姓名", "份数", "金额", "日期", "备注"}, Column(fields, "FieldCode"))
+                                                     ' A row moved down past the group at the end.
+                                                     fields.CurrentRowIndex = 2
+                                                     Click(dlg, "cmdDown")
+                                                     Assert.Equal({"姓名", "份数", "日期", "备注", "金额"}, Column(fields, "FieldCode"))
+                                                     ' After another deletion, the last row moved up past that group.
+                                                     ClickCell(fields, 0, "FieldNameAs")
+                                                     Click(dlg, "CmdDel")
+                                                     fields.CurrentRowIndex = 3
+                                                     Click(dlg, "cmdUp")
+                                                     Assert.Equal({"份数", "金额", "日期", "备注"}, Column(fields, "FieldCode"))
+                                                     Click(dlg, "CmdOk")
+                                                 End Sub))
+        Assert.Equal("份数,金额,日期", rd.GridPrintFields)
     End Sub
 
     <Fact>
