@@ -200,7 +200,7 @@ Partial Public Class FrmReportField
             strColumns += ",HeaderExpressions=System.String,HeaderContent=System.String"   '项目表达式，项目内容
             strColumns += ",HeaderMultiCol=System.Boolean,HeaderNextRow=System.Boolean"     '多列，新行
             strColumns += ",HeaderMultiRow=System.Boolean,HeaderFrame=System.Boolean"     '多行，边框
-            strColumns += ",HeaderLeftSpace=System.Int32,HeaderLength=System.Single"     '缩进，定长
+            strColumns += ",HeaderLeftSpace=System.Single,HeaderLength=System.Single"     '缩进，定长
             strColumns += ",HeaderAlign=System.String,HeaderFont=System.String"     '对齐，字体
             strColumns += ",HeaderOrder=System.String"
             KHTableAddColumn(tabHeader, strColumns)

@@ -380,11 +380,11 @@ Public Class FrmReportFieldTests
     <Fact>
     Public Sub Header_items_with_their_options_read_into_their_rows_and_OK_writes_them_back_unchanged()
         Dim rd As ReportDocument = NewReport()
-        Dim header As String = "{[\h\s2\w10\n\a\f\r2\t宋体,12]附加文字}{[\v20\c]第二项}"
+        Dim header As String = "{[\h\s2\w10\n\a\f\r2\t宋体,12]附加文字}{[\v20\c]第二项}{[\s2.5\w10]缩进}"
         rd.PageHeader = header
         Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
                                                      Dim items As DataGrid = Grid(dlg, "grdHeader")
-                                                     ' The left space (\s2) has no column in the grid.
+                                                     ' The left space (\s2, \s2.5 on the third) has no column in the grid.
                                                      Dim cells As String() = {"HeaderCheck", "HeaderLength", "HeaderMultiCol", "HeaderNextRow", "HeaderMultiRow", "HeaderFrame", "HeaderAlign", "HeaderFont", "HeaderExpressions", "HeaderContent"}
                                                      Assert.Equal({"False", "10", "False", "True", "True", "True", "右对齐2", "宋体,12", "[+附加项]", "附加文字"}, cells.Select(Function(c) Convert.ToString(Cell(items, 0, c))))
                                                      Assert.Equal({"True", "20", "True", "False", "False", "False", "居中", "", "[+附加项]", "第二项"}, cells.Select(Function(c) Convert.ToString(Cell(items, 1, c))))
