@@ -34,6 +34,9 @@ Partial Public Class FrmReportField
         '表格
         grdField_CurrentCellChanged(Nothing, Nothing)
 
+        ' The object table gets the columns that the header lookups and OK read, so their
+        ' filters find them.
+        KHTableAddColumn(tabObject, "Functionid=System.String,ObjectType=System.String,ObjectCode=System.String,ObjectName=System.String,ObjectValue=System.String")
         '页头
         '绘制样式
         HeaderBuildStyle()

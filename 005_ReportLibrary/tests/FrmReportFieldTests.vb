@@ -394,6 +394,27 @@ Public Class FrmReportFieldTests
     End Sub
 
     <Fact>
+    Public Sub An_added_item_that_names_a_page_parameter_is_kept_on_OK()
+        Dim rd As ReportDocument = NewReport()
+        Dim parameters As New DataTable()
+        For Each c As String In {"ObjectCode", "ObjectName", "ObjectValue"}
+            parameters.Columns.Add(c)
+        Next
+        parameters.Rows.Add("{=d}", "部门", "销售部")
+        rd.PageParameterTable = parameters
+        Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
+                                                     Dim items As DataGrid = Grid(dlg, "grdHeader")
+                                                     Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 0
+                                                     Application.DoEvents()
+                                                     Click(dlg, "cmdAdd")
+                                                     Cell(items, 0, "HeaderExpressions") = "[+附加项]"
+                                                     Cell(items, 0, "HeaderContent") = "部门:{=d}"
+                                                     Click(dlg, "CmdOk")
+                                                 End Sub))
+        Assert.Equal("{[\v30]部门:{=d}}", rd.PageHeader)
+    End Sub
+
+    <Fact>
     Public Sub A_report_without_a_table_warns_and_the_dialog_ends_with_Cancel()
         Dim rd As ReportDocument = NewReport()
         rd.PageTable = Nothing
