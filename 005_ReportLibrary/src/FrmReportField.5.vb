@@ -522,10 +522,9 @@ Partial Public Class FrmReportField
                     strContent = strDealHeader
                     strExpression = "[+附加项]"
                     For intObjectLen = 0 To tabObject.Rows.Count - 1
-                        ' The content is lower-cased here but ObjectCode is not, so an object code
-                        ' matches only if it is stored in lower case. Objects are tried before
-                        ' page parameters, and the first match wins.
-                        If strContent.ToLower.IndexOf(tabObject.Rows.Item(intObjectLen).Item("ObjectCode").ToString) >= 0 Then
+                        ' The content and ObjectCode are both lower-cased, so the match ignores case.
+                        ' Objects are tried before page parameters, and the first match wins.
+                        If strContent.ToLower.IndexOf(tabObject.Rows.Item(intObjectLen).Item("ObjectCode").ToString.ToLower) >= 0 Then
                             strExpression = "[=" & tabObject.Rows.Item(intObjectLen).Item("ObjectName").ToString & "]"
                             Exit For
                         End If
