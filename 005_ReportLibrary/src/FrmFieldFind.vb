@@ -15,7 +15,7 @@ Public Class FrmFieldFind
 
     End Sub
 
-    Const cstrDataTypeDateTime As String = "datetimepicker,datepicker, datetimepickerreadonly, datepickerreadonly,datetime,smalldatetime"
+    Const cstrDataTypeDateTime As String = "datetimepicker,datepicker,datetimepickerreadonly,datepickerreadonly,datetime,smalldatetime"
     Public FunctionID As Integer
 
     Public grdData As DataGrid

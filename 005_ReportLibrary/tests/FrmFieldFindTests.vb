@@ -62,13 +62,14 @@ Public Class FrmFieldFindTests
         Assert.Equal("部门 in('销售部','财务部') and 日期>='2026/12/15' and 日期<'2026/12/17' and 姓名 like '%1%' and 备注 is null and 份数='2'", sql)
     End Sub
     ''' <summary>
-    ''' Opens the dialog on the meals alone (no field table: it lists the table's columns), runs
-    ''' steps on it, and returns the filter that OK gave and the names it selects.
+    ''' Opens the dialog on the meals, with the field table given or none (it lists the table's
+    ''' columns), runs steps on it, and returns the filter that OK gave and the names it selects.
     ''' </summary>
-    Private Shared Function Filtered(ByVal steps As Action(Of Form), ByRef sql As String) As String()
+    Private Shared Function Filtered(ByVal steps As Action(Of Form), ByRef sql As String, Optional ByVal fields As DataTable = Nothing) As String()
         Dim t As DataTable = MealTable()
         Using frm As New FrmFieldFind
             frm.tabData = t
+            frm.tabField = fields
             Dim opened As New Answer(Sub(dlg)
                                          steps(dlg)
                                          Click(dlg, "cmdOk")
@@ -118,5 +119,18 @@ Public Class FrmFieldFindTests
                                          End Sub, sql)
         Assert.Equal("(日期 < '2026/12/17' or 日期>'2026/12/17 23:59:59') and 日期>='2026/12/15' and 部门 not in('后勤部') and 姓名 like '员工1%' and 姓名 like '%0' and 备注 is not null", sql)
         Assert.Equal({"员工10"}, names)
+    End Sub
+
+    <Fact>
+    Public Sub A_read_only_date_picker_field_equal_to_a_day_takes_the_whole_day()
+        Dim fields As New DataTable()
+        For Each c As String In {"TableCode", "FieldCode", "FieldCodeAS", "FieldName", "FieldDataSource", "FieldObjectType"}
+            fields.Columns.Add(c)
+        Next
+        fields.PrimaryKey = {fields.Columns("FieldCodeAS")}
+        fields.Rows.Add("", "日期", "日期", "用餐日期", "", "DatePickerReadOnly")
+        Dim sql As String = Nothing
+        Filtered(Sub(dlg) AddRow(dlg, "日期", " 等于 ", "2026/12/15"), sql, fields)
+        Assert.Equal("(日期 >= '2026/12/15' and 日期<='2026/12/15 23:59:59')", sql)
     End Sub
 End Class
