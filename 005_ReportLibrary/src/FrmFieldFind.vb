@@ -50,6 +50,7 @@ Public Class FrmFieldFind
         Dim strValue As String
         If cboResource.Text = "添加新条件" Then
             LvwConditionList.Items.Clear()
+            cmdDel.Enabled = False
             If cboField.Items.Count > 0 Then cboField.SelectedIndex = 0
             If cboCondition.Items.Count > 0 Then cboCondition.SelectedIndex = 0
             If cboRelation.Items.Count > 0 Then cboRelation.SelectedIndex = 0
@@ -325,6 +326,11 @@ BeginSaveName:
 
                 If Len(strConditionName) > 0 Then
                     strValue = GetResourceValue(LvwConditionList)
+                    Dim drNew As DataRow = ResourceManage.NewRow()
+                    drNew("ResourceObject") = ResourceObject
+                    drNew("ResourceName") = strConditionName
+                    drNew("ResourceValue") = strValue
+                    ResourceManage.Rows.Add(drNew)
                     cboResource.Items.Add(strConditionName)
 
                     cboResource.SelectedIndex = cboResource.Items.Count - 1
@@ -348,6 +354,9 @@ BeginEditName:
                     GoTo BeginEditName
                 End If
                 strValue = GetResourceValue(LvwConditionList)
+                Dim drEdit As DataRow = ResourceManage.Select("ResourceObject='" + ResourceObject + "'")(cboResource.SelectedIndex - 1)
+                drEdit("ResourceName") = strConditionName
+                drEdit("ResourceValue") = strValue
 
                 If strConditionName <> strCurrentConditionName Then
                     cboResource.Items.Item(cboResource.SelectedIndex) = strConditionName
@@ -357,6 +366,7 @@ BeginEditName:
                 cmdSave.Text = "清  除"
             Else
                 Dim intIndex As Integer = cboResource.SelectedIndex
+                ResourceManage.Select("ResourceObject='" + ResourceObject + "'")(intIndex - 1).Delete()
                 cboResource.Items.Remove(cboResource.Items(intIndex))
                 LvwConditionList.Items.Clear()
                 cboResource.SelectedIndex = 0

@@ -133,4 +133,61 @@ Public Class FrmFieldFindTests
         Filtered(Sub(dlg) AddRow(dlg, "日期", " 等于 ", "2026/12/15"), sql, fields)
         Assert.Equal("(日期 >= '2026/12/15' and 日期<='2026/12/15 23:59:59')", sql)
     End Sub
+
+    ''' <summary>
+    ''' Clicks, answering the name box (InputBox) that it opens with name, or with the name offered.
+    ''' </summary>
+    Private Shared Sub Named(ByVal name As String, ByVal click As Action)
+        Dim box As New Answer(Sub(f)
+                                  If name IsNot Nothing Then f.Controls.OfType(Of TextBox)().Single().Text = name
+                                  f.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                              End Sub)
+        click()
+        box.Check()
+    End Sub
+
+    <Fact>
+    Public Sub Saved_conditions_are_kept_in_the_resource_table_and_each_name_loads_its_own()
+        Dim saved As New DataTable()
+        For Each c As String In {"ResourceObject", "ResourceName", "ResourceValue"}
+            saved.Columns.Add(c)
+        Next
+        saved.Rows.Add("查询条件", "甲", "{部门}{}{部门}{ 等于 }{销售部}")
+        saved.Rows.Add("查询条件", "乙", "{部门}{}{部门}{ 等于 }{财务部}")
+        Using frm As New FrmFieldFind
+            frm.tabData = MealTable()
+            frm.FunctionID = 1
+            frm.UserID = 2
+            frm.ResourceManage = saved
+            Dim opened As New Answer(Sub(dlg)
+                                         Dim names As ComboBox = Ctl(Of ComboBox)(dlg, "cboResource")
+                                         Dim list As ListView = Ctl(Of ListView)(dlg, "LvwConditionList")
+                                         Dim values As Func(Of String()) = Function() list.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(3).Text).ToArray()
+                                         ' 甲 cleared: 乙, now first of the names, loads its own rows.
+                                         names.SelectedIndex = 1
+                                         Click(dlg, "cmdSave")
+                                         names.SelectedIndex = 1
+                                         Assert.Equal({"财务部"}, values())
+                                         ' A new condition starts empty, with nothing to delete.
+                                         names.SelectedIndex = 0
+                                         Click(dlg, "cmdDel")
+                                         Assert.Empty(values())
+                                         ' One saved under a new name loads again by it.
+                                         AddRow(dlg, "姓名", " 包含 ", "1")
+                                         Named("丙", Sub() Click(dlg, "cmdSave"))
+                                         names.SelectedIndex = 0
+                                         names.SelectedIndex = 2
+                                         Assert.Equal({"1"}, values())
+                                         ' 乙 with a row added, saved under its name.
+                                         names.SelectedIndex = 1
+                                         AddRow(dlg, "份数", " 等于 ", "2")
+                                         Named(Nothing, Sub() Click(dlg, "cmdSave"))
+                                         Click(dlg, "cmdOk")
+                                     End Sub)
+            Dim result As DialogResult = frm.ShowDialog()
+            opened.Check()
+            Assert.Equal(DialogResult.OK, result)
+        End Using
+        Assert.Equal({"乙|{部门}{}{部门}{ 等于 }{财务部}{份数}{ and }{份数}{ 等于 }{2}", "丙|{姓名}{}{姓名}{ 包含 }{1}"}, saved.Select().Select(Function(r) r("ResourceName") & "|" & r("ResourceValue")))
+    End Sub
 End Class
