@@ -198,6 +198,9 @@ Public Class FrmFieldFind
                 End If
 
                 strSubItemText = itmTemp.SubItems(2).Text
+                ' A quote in the value is doubled, as the filter's literals take it; a custom
+                ' condition is used as typed.
+                If strSubItemText <> " 自定义 " Then itmTemp.SubItems(3).Text = itmTemp.SubItems(3).Text.Replace("'", "''")
                 If strSubItemText = " 等于 " Then
                     If ("," & cstrDataTypeDateTime & ",").IndexOf("," & strFieldObjectType.ToLower() & ",") >= 0 Then
                         strTableCode = "(" & itmTemp.Tag & " >= '" & itmTemp.SubItems(3).Text & "' and " & itmTemp.Tag & "<='" & itmTemp.SubItems(3).Text & IIf(itmTemp.SubItems(3).Text.IndexOf(":") >= 0, "", " 23:59:59") & "')"
