@@ -15,7 +15,7 @@ Public Class FrmFieldFind
 
     End Sub
 
-    Const cstrDataTypeDateTime As String = "datetimepicker,datepicker, datetimepickerreadonly, datepickerreadonly,datetime,smalldatetime"
+    Const cstrDataTypeDateTime As String = "datetimepicker,datepicker,datetimepickerreadonly,datepickerreadonly,datetime,smalldatetime"
     Public FunctionID As Integer
 
     Public grdData As DataGrid
@@ -50,6 +50,7 @@ Public Class FrmFieldFind
         Dim strValue As String
         If cboResource.Text = "添加新条件" Then
             LvwConditionList.Items.Clear()
+            cmdDel.Enabled = False
             If cboField.Items.Count > 0 Then cboField.SelectedIndex = 0
             If cboCondition.Items.Count > 0 Then cboCondition.SelectedIndex = 0
             If cboRelation.Items.Count > 0 Then cboRelation.SelectedIndex = 0
@@ -197,6 +198,9 @@ Public Class FrmFieldFind
                 End If
 
                 strSubItemText = itmTemp.SubItems(2).Text
+                ' A quote in the value is doubled, as the filter's literals take it; a custom
+                ' condition is used as typed.
+                If strSubItemText <> " 自定义 " Then itmTemp.SubItems(3).Text = itmTemp.SubItems(3).Text.Replace("'", "''")
                 If strSubItemText = " 等于 " Then
                     If ("," & cstrDataTypeDateTime & ",").IndexOf("," & strFieldObjectType.ToLower() & ",") >= 0 Then
                         strTableCode = "(" & itmTemp.Tag & " >= '" & itmTemp.SubItems(3).Text & "' and " & itmTemp.Tag & "<='" & itmTemp.SubItems(3).Text & IIf(itmTemp.SubItems(3).Text.IndexOf(":") >= 0, "", " 23:59:59") & "')"
@@ -325,6 +329,11 @@ BeginSaveName:
 
                 If Len(strConditionName) > 0 Then
                     strValue = GetResourceValue(LvwConditionList)
+                    Dim drNew As DataRow = ResourceManage.NewRow()
+                    drNew("ResourceObject") = ResourceObject
+                    drNew("ResourceName") = strConditionName
+                    drNew("ResourceValue") = strValue
+                    ResourceManage.Rows.Add(drNew)
                     cboResource.Items.Add(strConditionName)
 
                     cboResource.SelectedIndex = cboResource.Items.Count - 1
@@ -348,6 +357,9 @@ BeginEditName:
                     GoTo BeginEditName
                 End If
                 strValue = GetResourceValue(LvwConditionList)
+                Dim drEdit As DataRow = ResourceManage.Select("ResourceObject='" + ResourceObject + "'")(cboResource.SelectedIndex - 1)
+                drEdit("ResourceName") = strConditionName
+                drEdit("ResourceValue") = strValue
 
                 If strConditionName <> strCurrentConditionName Then
                     cboResource.Items.Item(cboResource.SelectedIndex) = strConditionName
@@ -357,6 +369,7 @@ BeginEditName:
                 cmdSave.Text = "清  除"
             Else
                 Dim intIndex As Integer = cboResource.SelectedIndex
+                ResourceManage.Select("ResourceObject='" + ResourceObject + "'")(intIndex - 1).Delete()
                 cboResource.Items.Remove(cboResource.Items(intIndex))
                 LvwConditionList.Items.Clear()
                 cboResource.SelectedIndex = 0

@@ -34,6 +34,9 @@ Partial Public Class FrmReportField
         '表格
         grdField_CurrentCellChanged(Nothing, Nothing)
 
+        ' The object table gets the columns that the header lookups and OK read, so their
+        ' filters find them.
+        KHTableAddColumn(tabObject, "Functionid=System.String,ObjectType=System.String,ObjectCode=System.String,ObjectName=System.String,ObjectValue=System.String")
         '页头
         '绘制样式
         HeaderBuildStyle()
@@ -200,7 +203,7 @@ Partial Public Class FrmReportField
             strColumns += ",HeaderExpressions=System.String,HeaderContent=System.String"   '项目表达式，项目内容
             strColumns += ",HeaderMultiCol=System.Boolean,HeaderNextRow=System.Boolean"     '多列，新行
             strColumns += ",HeaderMultiRow=System.Boolean,HeaderFrame=System.Boolean"     '多行，边框
-            strColumns += ",HeaderLeftSpace=System.Int32,HeaderLength=System.Single"     '缩进，定长
+            strColumns += ",HeaderLeftSpace=System.Single,HeaderLength=System.Single"     '缩进，定长
             strColumns += ",HeaderAlign=System.String,HeaderFont=System.String"     '对齐，字体
             strColumns += ",HeaderOrder=System.String"
             KHTableAddColumn(tabHeader, strColumns)
@@ -519,10 +522,9 @@ Partial Public Class FrmReportField
                     strContent = strDealHeader
                     strExpression = "[+附加项]"
                     For intObjectLen = 0 To tabObject.Rows.Count - 1
-                        ' The content is lower-cased here but ObjectCode is not, so an object code
-                        ' matches only if it is stored in lower case. Objects are tried before
-                        ' page parameters, and the first match wins.
-                        If strContent.ToLower.IndexOf(tabObject.Rows.Item(intObjectLen).Item("ObjectCode").ToString) >= 0 Then
+                        ' The content and ObjectCode are both lower-cased, so the match ignores case.
+                        ' Objects are tried before page parameters, and the first match wins.
+                        If strContent.ToLower.IndexOf(tabObject.Rows.Item(intObjectLen).Item("ObjectCode").ToString.ToLower) >= 0 Then
                             strExpression = "[=" & tabObject.Rows.Item(intObjectLen).Item("ObjectName").ToString & "]"
                             Exit For
                         End If

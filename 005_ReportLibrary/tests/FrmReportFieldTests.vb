@@ -262,13 +262,16 @@ Public Class FrmReportFieldTests
                           Application.DoEvents()
                           Dim values As DataGrid = Grid(dlg, "grdRowToCol")
                           Assert.Equal({"销售部", "财务部", "后勤部"}, Column(values, "RowToColValue"))
-                          ClickCell(values, 2, "RowToColValue")
-                          Assert.Equal(2, values.CurrentRowIndex)
+                          ClickCell(values, 1, "RowToColValue")
+                          Assert.Equal(1, values.CurrentRowIndex)
                           Click(dlg, "CmdDel")
-                          Assert.Equal({"销售部", "财务部"}, Column(values, "RowToColValue"))
+                          Assert.Equal({"销售部", "后勤部"}, Column(values, "RowToColValue"))
+                          ' The row now last, moved down, stays last.
+                          Click(dlg, "cmdDown")
+                          Assert.Equal({"销售部", "后勤部"}, Column(values, "RowToColValue"))
                           Click(dlg, "CmdOk")
                       End Sub), "the preview was not drawn anew")
-                  Assert.Equal("部门:销售部,财务部", rd.RowToColValues)
+                  Assert.Equal("部门:销售部,后勤部", rd.RowToColValues)
               End Sub)
     End Sub
     ''' <summary>
@@ -346,19 +349,69 @@ Public Class FrmReportFieldTests
     End Sub
 
     <Fact>
+    Public Sub Fields_moved_after_a_deletion_stay_within_the_rows_listed()
+        Dim rd As ReportDocument = NewReport()
+        rd.GridSelectStyle &= ",日期.Group=时间,备注.Group=时间"
+        Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
+                                                     Dim fields As DataGrid = Grid(dlg, "grdField")
+                                                     fields.CurrentRowIndex = 1
+                                                     Click(dlg, "cmdUp")
+                                                     ClickCell(fields, 1, "FieldNameAs")
+                                                     Click(dlg, "CmdDel")
+                                                     ' The last row moved down stays last.
+                                                     fields.CurrentRowIndex = 4
+                                                     Click(dlg, "cmdDown")
+                                                     Assert.Equal({"姓名", "份数", "金额", "日期", "备注"}, Column(fields, "FieldCode"))
+                                                     ' A row moved down past the group at the end.
+                                                     fields.CurrentRowIndex = 2
+                                                     Click(dlg, "cmdDown")
+                                                     Assert.Equal({"姓名", "份数", "日期", "备注", "金额"}, Column(fields, "FieldCode"))
+                                                     ' After another deletion, the last row moved up past that group.
+                                                     ClickCell(fields, 0, "FieldNameAs")
+                                                     Click(dlg, "CmdDel")
+                                                     fields.CurrentRowIndex = 3
+                                                     Click(dlg, "cmdUp")
+                                                     Assert.Equal({"份数", "金额", "日期", "备注"}, Column(fields, "FieldCode"))
+                                                     Click(dlg, "CmdOk")
+                                                 End Sub))
+        Assert.Equal("份数,金额,日期", rd.GridPrintFields)
+    End Sub
+
+    <Fact>
     Public Sub Header_items_with_their_options_read_into_their_rows_and_OK_writes_them_back_unchanged()
         Dim rd As ReportDocument = NewReport()
-        Dim header As String = "{[\h\s2\w10\n\a\f\r2\t宋体,12]附加文字}{[\v20\c]第二项}"
+        Dim header As String = "{[\h\s2\w10\n\a\f\r2\t宋体,12]附加文字}{[\v20\c]第二项}{[\s2.5\w10]缩进}"
         rd.PageHeader = header
         Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
                                                      Dim items As DataGrid = Grid(dlg, "grdHeader")
-                                                     ' The left space (\s2) has no column in the grid.
+                                                     ' The left space (\s2, \s2.5 on the third) has no column in the grid.
                                                      Dim cells As String() = {"HeaderCheck", "HeaderLength", "HeaderMultiCol", "HeaderNextRow", "HeaderMultiRow", "HeaderFrame", "HeaderAlign", "HeaderFont", "HeaderExpressions", "HeaderContent"}
                                                      Assert.Equal({"False", "10", "False", "True", "True", "True", "右对齐2", "宋体,12", "[+附加项]", "附加文字"}, cells.Select(Function(c) Convert.ToString(Cell(items, 0, c))))
                                                      Assert.Equal({"True", "20", "True", "False", "False", "False", "居中", "", "[+附加项]", "第二项"}, cells.Select(Function(c) Convert.ToString(Cell(items, 1, c))))
                                                      Click(dlg, "CmdOk")
                                                  End Sub))
         Assert.Equal(header, rd.PageHeader)
+    End Sub
+
+    <Fact>
+    Public Sub An_added_item_that_names_a_page_parameter_is_kept_on_OK()
+        Dim rd As ReportDocument = NewReport()
+        Dim parameters As New DataTable()
+        For Each c As String In {"ObjectCode", "ObjectName", "ObjectValue"}
+            parameters.Columns.Add(c)
+        Next
+        parameters.Rows.Add("{=d}", "部门", "销售部")
+        rd.PageParameterTable = parameters
+        Assert.Equal(DialogResult.OK, Opened(rd, Sub(dlg)
+                                                     Dim items As DataGrid = Grid(dlg, "grdHeader")
+                                                     Ctl(Of TabControl)(dlg, Tabs).SelectedIndex = 0
+                                                     Application.DoEvents()
+                                                     Click(dlg, "cmdAdd")
+                                                     Cell(items, 0, "HeaderExpressions") = "[+附加项]"
+                                                     Cell(items, 0, "HeaderContent") = "部门:{=d}"
+                                                     Click(dlg, "CmdOk")
+                                                 End Sub))
+        Assert.Equal("{[\v30]部门:{=d}}", rd.PageHeader)
     End Sub
 
     <Fact>
