@@ -160,7 +160,7 @@ Partial Public Class ReportDocument
                     sWrite.WriteLine("<table border=1>")
                     sWrite.WriteLine("<tr>")
                     For i = 0 To dsReport.Tables(0).Columns.Count - 1
-                        sWrite.Write("<td>{0}</td>", dsReport.Tables(0).Columns(i).ColumnName.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;"))
+                        sWrite.Write("<td>{0}</td>", System.Web.HttpUtility.HtmlEncode(dsReport.Tables(0).Columns(i).ColumnName))
                     Next
                     sWrite.WriteLine("</tr>")
                     For i = 0 To dsReport.Tables(0).Rows.Count - 1
@@ -173,7 +173,7 @@ Partial Public Class ReportDocument
                                 strSystemName = strSystemName.Substring(0, Len(strSystemName) - 8)
                             End If
                             ' Empty cells get &nbsp; so the table still draws their borders.
-                            sWrite.Write("<td>{0}</td>", IIf(strSystemName = "", "&nbsp;", strSystemName.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")))
+                            sWrite.Write("<td>{0}</td>", IIf(strSystemName = "", "&nbsp;", System.Web.HttpUtility.HtmlEncode(strSystemName)))
                         Next
                         sWrite.WriteLine("</tr>")
                     Next
