@@ -219,7 +219,7 @@ Public Class ColumnStyleTests
         Dim t As DataTable = NewTable()
         Dim pin As DataGridPushPinColumn = PinColumn()
         Dim grid As DataGridEx.DataGridEx = ShowGrid(t, TextColumn("Name"), pin)
-        Dim lock As Threading.Mutex = CType(GetType(DataGridPushPinColumn).GetField("m", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(pin), Threading.Mutex)
+        Dim lock As Threading.Mutex = CType(GetType(DataGridPushPinColumn).GetField("objCtlMutex", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(pin), Threading.Mutex)
         ' Whether another thread can take the lock at once.
         Dim free As Func(Of Boolean) = Function()
                                            Dim taken As Boolean

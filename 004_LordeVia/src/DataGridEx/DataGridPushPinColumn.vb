@@ -98,9 +98,9 @@ Public Class DataGridPushPinColumn
         ' IsEditing holds the row in edit, or -1. The control is created once per edit, on the
         ' first paint of that row.
         If Me.IsEditing = RowNum Then
-            ' m guards creating and removing privCtl. A Mutex is owned per thread and can be taken
+            ' objCtlMutex guards creating and removing privCtl. A Mutex is owned per thread and can be taken
             ' again by the thread that already holds it.
-            m.WaitOne()
+            objCtlMutex.WaitOne()
             If privCtl Is Nothing Then
                 ' A cell starting at or left of the row header width gets no control and is only
                 ' repainted.
@@ -122,7 +122,7 @@ Public Class DataGridPushPinColumn
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
             End If
-            m.ReleaseMutex()
+            objCtlMutex.ReleaseMutex()
         End If
         bkBrush.Dispose()
     End Sub
@@ -152,7 +152,7 @@ Public Class DataGridPushPinColumn
         g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
 
         If Me.IsEditing = RowNum Then
-            m.WaitOne()
+            objCtlMutex.WaitOne()
             If privCtl Is Nothing Then
                 If Bounds.X > DataGridTableStyle.DataGrid.RowHeaderWidth Then
                     privCtl = New PushPinControl(isChecked, Me, Source, RowNum)
@@ -168,7 +168,7 @@ Public Class DataGridPushPinColumn
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
             End If
-            m.ReleaseMutex()
+            objCtlMutex.ReleaseMutex()
         End If
         bkBrush.Dispose()
     End Sub
@@ -198,7 +198,7 @@ Public Class DataGridPushPinColumn
         g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
 
         If Me.IsEditing = RowNum Then
-            m.WaitOne()
+            objCtlMutex.WaitOne()
             If privCtl Is Nothing Then
                 If Bounds.X > DataGridTableStyle.DataGrid.RowHeaderWidth Then
                     privCtl = New PushPinControl(isChecked, Me, Source, RowNum)
@@ -214,7 +214,7 @@ Public Class DataGridPushPinColumn
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
             End If
-            m.ReleaseMutex()
+            objCtlMutex.ReleaseMutex()
         End If
     End Sub
 
@@ -229,7 +229,7 @@ Public Class DataGridPushPinColumn
         Me.IsEditing = -1
         Me.SavedY = -1
         Me.SavedX = -1
-        m.WaitOne()
+        objCtlMutex.WaitOne()
         If privCtl IsNot Nothing Then
             Try
                 Me.DataGridTableStyle.DataGrid.Controls.Remove(privCtl)
@@ -238,7 +238,7 @@ Public Class DataGridPushPinColumn
             Catch ex As Exception
             End Try
         End If
-        m.ReleaseMutex()
+        objCtlMutex.ReleaseMutex()
         Me.DataGridTableStyle.DataGrid.Invalidate()
     End Sub
     Public Sub CellPaint(ByVal g As System.Drawing.Graphics, _
@@ -254,13 +254,13 @@ Public Class DataGridPushPinColumn
     ''' Cancelling drops the control and the edit state without writing a value.
     ''' </summary>
     Protected Overrides Sub Abort(ByVal RowNum As Integer)
-        m.WaitOne()
+        objCtlMutex.WaitOne()
         If privCtl IsNot Nothing Then
             Me.DataGridTableStyle.DataGrid.Controls.Remove(privCtl)
             privCtl.Dispose()
             privCtl = Nothing
         End If
-        m.ReleaseMutex()
+        objCtlMutex.ReleaseMutex()
         Me.IsEditing = -1
         Me.SavedY = -1
         Me.SavedX = -1
@@ -283,13 +283,13 @@ Public Class DataGridPushPinColumn
         Me.SavedY = -1
         Me.SavedX = -1
         Me.IsEditing = -1
-        m.WaitOne()
+        objCtlMutex.WaitOne()
         If privCtl IsNot Nothing Then
             Me.DataGridTableStyle.DataGrid.Controls.Remove(privCtl)
             privCtl.Dispose()
             privCtl = Nothing
         End If
-        m.ReleaseMutex()
+        objCtlMutex.ReleaseMutex()
     End Function
 
     ''' <summary>
@@ -330,7 +330,7 @@ End Sub
     Private SavedY As Integer
     Private SavedX As Integer
 
-    Private m As New System.Threading.Mutex
+    Private objCtlMutex As New System.Threading.Mutex
     ''' <summary>
     ''' Row being edited, or -1 for none.
     ''' </summary>
