@@ -95,9 +95,9 @@ Public Class DataGridPushPinColumn
         ' 16-pixel image 12 pixels in.
         g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
 
-        ' IsEditing holds the row in edit, or -1. The control is created once per edit, on the
+        ' intEditingRow holds the row in edit, or -1. The control is created once per edit, on the
         ' first paint of that row.
-        If Me.IsEditing = RowNum Then
+        If Me.intEditingRow = RowNum Then
             ' objCtlMutex guards creating and removing privCtl. A Mutex is owned per thread and can be taken
             ' again by the thread that already holds it.
             objCtlMutex.WaitOne()
@@ -151,7 +151,7 @@ Public Class DataGridPushPinColumn
         g.FillRectangle(bkBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
         g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
 
-        If Me.IsEditing = RowNum Then
+        If Me.intEditingRow = RowNum Then
             objCtlMutex.WaitOne()
             If privCtl Is Nothing Then
                 If Bounds.X > DataGridTableStyle.DataGrid.RowHeaderWidth Then
@@ -197,7 +197,7 @@ Public Class DataGridPushPinColumn
         g.FillRectangle(BackBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
         g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
 
-        If Me.IsEditing = RowNum Then
+        If Me.intEditingRow = RowNum Then
             objCtlMutex.WaitOne()
             If privCtl Is Nothing Then
                 If Bounds.X > DataGridTableStyle.DataGrid.RowHeaderWidth Then
@@ -226,7 +226,7 @@ Public Class DataGridPushPinColumn
         RemoveHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
         ' Edit state is cleared before the control is removed, and the grid is then repainted so
         ' the pin image shows again.
-        Me.IsEditing = -1
+        Me.intEditingRow = -1
         Me.SavedY = -1
         Me.SavedX = -1
         objCtlMutex.WaitOne()
@@ -261,7 +261,7 @@ Public Class DataGridPushPinColumn
             privCtl = Nothing
         End If
         objCtlMutex.ReleaseMutex()
-        Me.IsEditing = -1
+        Me.intEditingRow = -1
         Me.SavedY = -1
         Me.SavedX = -1
     End Sub
@@ -282,7 +282,7 @@ Public Class DataGridPushPinColumn
         CommitEdit = Me.SetValue(DataSource, RowNum, CType(Value, Boolean))
         Me.SavedY = -1
         Me.SavedX = -1
-        Me.IsEditing = -1
+        Me.intEditingRow = -1
         objCtlMutex.WaitOne()
         If privCtl IsNot Nothing Then
             Me.DataGridTableStyle.DataGrid.Controls.Remove(privCtl)
@@ -312,15 +312,15 @@ ByVal CellIsVisible As Boolean)
     ' Moving to another row first stores the pin value of the row being left. Editing row 2 and
     ' entering row 5 writes row 2, then marks row 5. Errors here, e.g. when no control exists yet,
     ' are ignored.
-    If Me.IsEditing <> Rownum And Me.IsEditing >= 0 Then
+    If Me.intEditingRow <> Rownum And Me.intEditingRow >= 0 Then
         Try
-            CommitEdit(Source, Me.IsEditing, privCtl.Value)
-            Me.Commit(Source, Me.IsEditing)
+            CommitEdit(Source, Me.intEditingRow, privCtl.Value)
+            Me.Commit(Source, Me.intEditingRow)
         Catch
 
         End Try
     End If
-    Me.IsEditing = Rownum
+    Me.intEditingRow = Rownum
     ' Repainting makes Paint create the control for the new row.
     Me.DataGridTableStyle.DataGrid.Invalidate()
 End Sub
@@ -334,7 +334,7 @@ End Sub
     ''' <summary>
     ''' Row being edited, or -1 for none.
     ''' </summary>
-    Private IsEditing As Integer = -1
+    Private intEditingRow As Integer = -1
 
 
 
