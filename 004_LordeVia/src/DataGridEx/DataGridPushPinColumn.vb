@@ -116,7 +116,7 @@ Public Class DataGridPushPinColumn
                     ' The control stays at a fixed position, so a scroll or a move to another cell
                     ' removes it.
                     AddHandler Me.DataGridTableStyle.DataGrid.CurrentCellChanged, New EventHandler(AddressOf HidePushPinControl)
-                    AddHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
+                    AddHandler Me.DataGridTableStyle.DataGrid.Scroll, New EventHandler(AddressOf HidePushPinControl)
                 Else
                     g.FillRectangle(bkBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
@@ -162,7 +162,7 @@ Public Class DataGridPushPinColumn
                     privCtl.Size = New Size(Bounds.Width, Bounds.Height)
                     Me.DataGridTableStyle.DataGrid.Controls.Add(privCtl)
                     AddHandler Me.DataGridTableStyle.DataGrid.CurrentCellChanged, New EventHandler(AddressOf HidePushPinControl)
-                    AddHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
+                    AddHandler Me.DataGridTableStyle.DataGrid.Scroll, New EventHandler(AddressOf HidePushPinControl)
                 Else
                     g.FillRectangle(bkBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
@@ -208,7 +208,7 @@ Public Class DataGridPushPinColumn
                     privCtl.Size = New Size(Bounds.Width, Bounds.Height)
                     Me.DataGridTableStyle.DataGrid.Controls.Add(privCtl)
                     AddHandler Me.DataGridTableStyle.DataGrid.CurrentCellChanged, New EventHandler(AddressOf HidePushPinControl)
-                    AddHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
+                    AddHandler Me.DataGridTableStyle.DataGrid.Scroll, New EventHandler(AddressOf HidePushPinControl)
                 Else
                     g.FillRectangle(BackBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
@@ -223,7 +223,7 @@ Public Class DataGridPushPinColumn
         ' Removing with a new delegate works because delegates to the same method on the same
         ' instance compare equal.
         RemoveHandler Me.DataGridTableStyle.DataGrid.CurrentCellChanged, New EventHandler(AddressOf HidePushPinControl)
-        RemoveHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
+        RemoveHandler Me.DataGridTableStyle.DataGrid.Scroll, New EventHandler(AddressOf HidePushPinControl)
         ' Edit state is cleared before the control is removed, and the grid is then repainted so
         ' the pin image shows again.
         Me.intEditingRow = -1
@@ -279,7 +279,7 @@ Public Class DataGridPushPinColumn
     ''' </summary>
     Public Function CommitEdit(ByVal DataSource As CurrencyManager, _
     ByVal RowNum As Integer, ByVal Value As Boolean) As Boolean
-        CommitEdit = Me.SetValue(DataSource, RowNum, CType(Value, Boolean))
+        CommitEdit = Me.SetValue(DataSource, RowNum, Value)
         Me.SavedY = -1
         Me.SavedX = -1
         Me.intEditingRow = -1
