@@ -286,13 +286,13 @@ Public Class DataGridComboBoxColumn
     End Function
 
     Protected Overrides Function GetPreferredSize(ByVal g As Graphics, ByVal Value As Object) As Size
-        Dim Width As Size
-        Width = Size.Ceiling(g.MeasureString(Me.GetText(Value), DataGridTableStyle.DataGrid.Font))
+        Dim sz As Size
+        sz = Size.Ceiling(g.MeasureString(Me.GetText(Value), DataGridTableStyle.DataGrid.Font))
 
-        Width.Width = Width.Width + (xMargin + Me.DataGridTableGridLineWidth)
+        sz.Width = sz.Width + (xMargin + Me.DataGridTableGridLineWidth)
         ' The measured height shrinks by 1 pixel because yMargin is -1.
-        Width.Height = Width.Height + yMargin
-        Return Width
+        sz.Height = sz.Height + yMargin
+        Return sz
 
     End Function
 
