@@ -76,7 +76,7 @@ Public Class PictureBoxEx
     ''' <summary>
     ''' 图片框Resize事件将图片的大小装至中部
     ''' </summary>
-    Private Sub DBPhotoBox_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Resize
+    Private Sub PictureBoxEx_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Resize
         ' PictureBox1 always fills the control. The resize handler also reapplies the stored
         ' border style.
         Me.PictureBox1.Left = 0 'PictureBox1的位置与大小和UserControl相等
@@ -99,7 +99,7 @@ Public Class PictureBoxEx
     ''' <summary>
     ''' 导入图片
     ''' </summary>
-    Private Sub MenuItem1_Click_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
+    Private Sub MenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
 
         Dim opf As New OpenFileDialog()
         opf.Filter = "图片文件(*.jpg;*.bmp;*.gif;*.ico)|*.jpg;*.bmp;*.gif;*.ico"
