@@ -95,12 +95,12 @@ Public Class DataGridPushPinColumn
         ' 16-pixel image 12 pixels in.
         g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
 
-        ' IsEditing holds the row in edit, or -1. The control is created once per edit, on the
+        ' intEditingRow holds the row in edit, or -1. The control is created once per edit, on the
         ' first paint of that row.
-        If Me.IsEditing = RowNum Then
-            ' m guards creating and removing privCtl. A Mutex is owned per thread and can be taken
+        If Me.intEditingRow = RowNum Then
+            ' objCtlMutex guards creating and removing privCtl. A Mutex is owned per thread and can be taken
             ' again by the thread that already holds it.
-            m.WaitOne()
+            objCtlMutex.WaitOne()
             If privCtl Is Nothing Then
                 ' A cell starting at or left of the row header width gets no control and is only
                 ' repainted.
@@ -116,13 +116,13 @@ Public Class DataGridPushPinColumn
                     ' The control stays at a fixed position, so a scroll or a move to another cell
                     ' removes it.
                     AddHandler Me.DataGridTableStyle.DataGrid.CurrentCellChanged, New EventHandler(AddressOf HidePushPinControl)
-                    AddHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
+                    AddHandler Me.DataGridTableStyle.DataGrid.Scroll, New EventHandler(AddressOf HidePushPinControl)
                 Else
                     g.FillRectangle(bkBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
             End If
-            m.ReleaseMutex()
+            objCtlMutex.ReleaseMutex()
         End If
         bkBrush.Dispose()
     End Sub
@@ -151,8 +151,8 @@ Public Class DataGridPushPinColumn
         g.FillRectangle(bkBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
         g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
 
-        If Me.IsEditing = RowNum Then
-            m.WaitOne()
+        If Me.intEditingRow = RowNum Then
+            objCtlMutex.WaitOne()
             If privCtl Is Nothing Then
                 If Bounds.X > DataGridTableStyle.DataGrid.RowHeaderWidth Then
                     privCtl = New PushPinControl(isChecked, Me, Source, RowNum)
@@ -162,13 +162,13 @@ Public Class DataGridPushPinColumn
                     privCtl.Size = New Size(Bounds.Width, Bounds.Height)
                     Me.DataGridTableStyle.DataGrid.Controls.Add(privCtl)
                     AddHandler Me.DataGridTableStyle.DataGrid.CurrentCellChanged, New EventHandler(AddressOf HidePushPinControl)
-                    AddHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
+                    AddHandler Me.DataGridTableStyle.DataGrid.Scroll, New EventHandler(AddressOf HidePushPinControl)
                 Else
                     g.FillRectangle(bkBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
             End If
-            m.ReleaseMutex()
+            objCtlMutex.ReleaseMutex()
         End If
         bkBrush.Dispose()
     End Sub
@@ -197,8 +197,8 @@ Public Class DataGridPushPinColumn
         g.FillRectangle(BackBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
         g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
 
-        If Me.IsEditing = RowNum Then
-            m.WaitOne()
+        If Me.intEditingRow = RowNum Then
+            objCtlMutex.WaitOne()
             If privCtl Is Nothing Then
                 If Bounds.X > DataGridTableStyle.DataGrid.RowHeaderWidth Then
                     privCtl = New PushPinControl(isChecked, Me, Source, RowNum)
@@ -208,13 +208,13 @@ Public Class DataGridPushPinColumn
                     privCtl.Size = New Size(Bounds.Width, Bounds.Height)
                     Me.DataGridTableStyle.DataGrid.Controls.Add(privCtl)
                     AddHandler Me.DataGridTableStyle.DataGrid.CurrentCellChanged, New EventHandler(AddressOf HidePushPinControl)
-                    AddHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
+                    AddHandler Me.DataGridTableStyle.DataGrid.Scroll, New EventHandler(AddressOf HidePushPinControl)
                 Else
                     g.FillRectangle(BackBrush, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height)
                     g.DrawImage(img, Bounds.X + (Bounds.Width - img.Width) \ 2, Bounds.Y, img.Width, img.Height)
                 End If
             End If
-            m.ReleaseMutex()
+            objCtlMutex.ReleaseMutex()
         End If
     End Sub
 
@@ -223,13 +223,13 @@ Public Class DataGridPushPinColumn
         ' Removing with a new delegate works because delegates to the same method on the same
         ' instance compare equal.
         RemoveHandler Me.DataGridTableStyle.DataGrid.CurrentCellChanged, New EventHandler(AddressOf HidePushPinControl)
-        RemoveHandler CType(Me.DataGridTableStyle.DataGrid, DataGrid).Scroll, New EventHandler(AddressOf HidePushPinControl)
+        RemoveHandler Me.DataGridTableStyle.DataGrid.Scroll, New EventHandler(AddressOf HidePushPinControl)
         ' Edit state is cleared before the control is removed, and the grid is then repainted so
         ' the pin image shows again.
-        Me.IsEditing = -1
+        Me.intEditingRow = -1
         Me.SavedY = -1
         Me.SavedX = -1
-        m.WaitOne()
+        objCtlMutex.WaitOne()
         If privCtl IsNot Nothing Then
             Try
                 Me.DataGridTableStyle.DataGrid.Controls.Remove(privCtl)
@@ -238,7 +238,7 @@ Public Class DataGridPushPinColumn
             Catch ex As Exception
             End Try
         End If
-        m.ReleaseMutex()
+        objCtlMutex.ReleaseMutex()
         Me.DataGridTableStyle.DataGrid.Invalidate()
     End Sub
     Public Sub CellPaint(ByVal g As System.Drawing.Graphics, _
@@ -254,14 +254,14 @@ Public Class DataGridPushPinColumn
     ''' Cancelling drops the control and the edit state without writing a value.
     ''' </summary>
     Protected Overrides Sub Abort(ByVal RowNum As Integer)
-        m.WaitOne()
+        objCtlMutex.WaitOne()
         If privCtl IsNot Nothing Then
             Me.DataGridTableStyle.DataGrid.Controls.Remove(privCtl)
             privCtl.Dispose()
             privCtl = Nothing
         End If
-        m.ReleaseMutex()
-        Me.IsEditing = -1
+        objCtlMutex.ReleaseMutex()
+        Me.intEditingRow = -1
         Me.SavedY = -1
         Me.SavedX = -1
     End Sub
@@ -279,17 +279,17 @@ Public Class DataGridPushPinColumn
     ''' </summary>
     Public Function CommitEdit(ByVal DataSource As CurrencyManager, _
     ByVal RowNum As Integer, ByVal Value As Boolean) As Boolean
-        CommitEdit = Me.SetValue(DataSource, RowNum, CType(Value, Boolean))
+        CommitEdit = Me.SetValue(DataSource, RowNum, Value)
         Me.SavedY = -1
         Me.SavedX = -1
-        Me.IsEditing = -1
-        m.WaitOne()
+        Me.intEditingRow = -1
+        objCtlMutex.WaitOne()
         If privCtl IsNot Nothing Then
             Me.DataGridTableStyle.DataGrid.Controls.Remove(privCtl)
             privCtl.Dispose()
             privCtl = Nothing
         End If
-        m.ReleaseMutex()
+        objCtlMutex.ReleaseMutex()
     End Function
 
     ''' <summary>
@@ -312,15 +312,15 @@ ByVal CellIsVisible As Boolean)
     ' Moving to another row first stores the pin value of the row being left. Editing row 2 and
     ' entering row 5 writes row 2, then marks row 5. Errors here, e.g. when no control exists yet,
     ' are ignored.
-    If Me.IsEditing <> Rownum And Me.IsEditing >= 0 Then
+    If Me.intEditingRow <> Rownum And Me.intEditingRow >= 0 Then
         Try
-            CommitEdit(Source, Me.IsEditing, privCtl.Value)
-            Me.Commit(Source, Me.IsEditing)
+            CommitEdit(Source, Me.intEditingRow, privCtl.Value)
+            Me.Commit(Source, Me.intEditingRow)
         Catch
 
         End Try
     End If
-    Me.IsEditing = Rownum
+    Me.intEditingRow = Rownum
     ' Repainting makes Paint create the control for the new row.
     Me.DataGridTableStyle.DataGrid.Invalidate()
 End Sub
@@ -330,11 +330,11 @@ End Sub
     Private SavedY As Integer
     Private SavedX As Integer
 
-    Private m As New System.Threading.Mutex
+    Private objCtlMutex As New System.Threading.Mutex
     ''' <summary>
     ''' Row being edited, or -1 for none.
     ''' </summary>
-    Private IsEditing As Integer = -1
+    Private intEditingRow As Integer = -1
 
 
 
