@@ -103,11 +103,8 @@ Public NotInheritable Class TableDataHelper
         Dim strSplitTempFields() As String
         Dim tabReturn As New DataTable
         Dim ColumnTemp As System.Data.DataColumn
-        Dim ColumnsSort() As System.Data.DataColumn
         Dim RowsTemp() As DataRow
-        Dim RowTemp As System.Data.DataRow
         Dim RowReturn As System.Data.DataRow
-        Dim strSplitSorts() As String
         Dim blRowExists As Boolean
         Dim strGroups() As String
         Dim strLastGroupValues() As String
