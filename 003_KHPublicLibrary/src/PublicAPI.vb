@@ -10,7 +10,7 @@ Public NotInheritable Class PublicAPI
     Public Const SND_ASYNC = &H1        '   play asynchronously
 #End Region
 
-#Region "kernal32"
+#Region "kernel32"
 
     ''' <summary>
     ''' Seen as unsigned this is 0xFFFFFFFF, so a wait never times out.
@@ -68,7 +68,7 @@ Public NotInheritable Class PublicAPI
 
 #Region "Registry"
 
-    '-- winntuh.h -- registry access rights
+    '-- winnt.h -- registry access rights
     Public Const READ_CONTROL = &H20000
     Public Const STANDARD_RIGHTS_READ = READ_CONTROL
     Public Const PROCESS_QUERY_INFORMATION = &H400
