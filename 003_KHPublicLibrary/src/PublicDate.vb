@@ -24,23 +24,23 @@ Public NotInheritable Class PublicDate
     '程序运行时，不再需要进行读取资料-作为常量保存到程序中
     '*************************************************************************************
     Public Shared Function KhToChineseDate(ByVal dtmDate As Date) As String
-        'chpoav    农历年起始数据
+        'strYearRecord 农历年起始数据
         'yearav    天数差
-        'datesum   农历月份序号
+        'lngMonth  农历月份序号
         'monthDays 农历月份天数
         Dim i As Long, j As Long
-        Dim plaintip As String
-        Dim clen As String, chpoav As String
+        Dim strLunarTable As String
+        Dim strRecord As String, strYearRecord As String
         Dim bIsRunMonth As Boolean
-        Dim chyrl As String
-        Dim yearav As Long, datesum As Long, monthDays As Long
-        Dim dtime As String, dtm As String
-        plaintip = ""
+        Dim strNow As String
+        Dim yearav As Long, lngMonth As Long, monthDays As Long
+        Dim strNewYearDate As String, strSeparator As String
+        strLunarTable = ""
         ' Each record is a 10-character lunar new-year date in yyyy/MM/dd form. It is followed
         ' by one 3-character token per month: a space or "+", then the length 29 or 30. "+"
         ' marks the leap month. Records are in ascending order and each ends with a comma. The
         ' parsing below depends on these fixed widths.
-        plaintip = plaintip & _
+        strLunarTable = strLunarTable & _
         "1840/02/03 30 29 30 29 29 30 29 30 29 30 30 30," & _
         "1841/01/23 29 30 29+30 29 29 30 29 30 29 30 29 30," & _
         "1842/02/10 30 30 29 30 29 29 30 29 30 29 30 29," & _
@@ -253,7 +253,7 @@ Public NotInheritable Class PublicDate
         "2049/02/02 30 29 30 29 30 30 29 30 30 29 30 29," & _
         "2050/01/23 29 30 29+30 29 30 29 30 30 29 30 30 29,"
         '*******************************************************************************
-        Dim StrResut As String = ""
+        Dim StrResult As String = ""
         ' The table starts at 1840 so that dates in January 1841 before the new year fall in
         ' lunar 1840. It ends at 2050 so that every date up to 2049 has a following record to
         ' stop the search. Out of range, a message box is shown and an empty string is
@@ -261,88 +261,88 @@ Public NotInheritable Class PublicDate
         If Year(dtmDate) < 1841 Or Year(dtmDate) > 2049 Then
             MessageBox.Show("年份超出1841-2049年", "错误提示", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Else
-            'chpoav为农历年起始数据
-            For i = 1 To Len(plaintip)
+            'strYearRecord为农历年起始数据
+            For i = 1 To Len(strLunarTable)
                 ' The test always reads the first four characters, not position i. So i stays
                 ' at 1 only while the table begins with the 1840 record, and that record must
                 ' remain first.
-                If Val(Mid(plaintip, 1, 4)) = 1840 Then Exit For   '找到1840年起始位置
+                If Val(Mid(strLunarTable, 1, 4)) = 1840 Then Exit For   '找到1840年起始位置
             Next
-            clen = ""  '存放读取的临时数据
-            For i = i To Len(plaintip)  '从起始位置开始找阴历起始日期
-                If Mid(plaintip, i, 1) <> "," Then clen = clen & Mid(plaintip, i, 1)
-                If Len(clen) > 0 And (Mid(plaintip, i, 1) = "," Or i = Len(plaintip)) Then  '如果i达到结尾，则得到结尾的阴历日期
-                    ' chpoav is Nothing for the first record, and Len(Nothing) is 0, so the
+            strRecord = ""  '存放读取的临时数据
+            For i = i To Len(strLunarTable)  '从起始位置开始找阴历起始日期
+                If Mid(strLunarTable, i, 1) <> "," Then strRecord = strRecord & Mid(strLunarTable, i, 1)
+                If Len(strRecord) > 0 And (Mid(strLunarTable, i, 1) = "," Or i = Len(strLunarTable)) Then  '如果i达到结尾，则得到结尾的阴历日期
+                    ' strYearRecord is Nothing for the first record, and Len(Nothing) is 0, so the
                     ' first record is not checked against a predecessor.
-                    If Len(chpoav) > 0 Then
+                    If Len(strYearRecord) > 0 Then
                         '与上一年数据前后衔接，计算天数的差数
-                        yearav = -(DateDiff(DateInterval.Day, DateSerial(Val(Mid(chpoav, 1, 4)), Val(Mid(chpoav, 6, 2)), Val(Mid(chpoav, 9, 2))), _
-                                   DateSerial(Val(Mid(clen, 1, 4)), Val(Mid(clen, 6, 2)), Val(Mid(clen, 9, 2)))))
-                        For j = 11 To Len(chpoav) Step 3
-                            yearav = yearav + Math.Abs(Val(Mid(chpoav, j, 3)))
+                        yearav = -(DateDiff(DateInterval.Day, DateSerial(Val(Mid(strYearRecord, 1, 4)), Val(Mid(strYearRecord, 6, 2)), Val(Mid(strYearRecord, 9, 2))), _
+                                   DateSerial(Val(Mid(strRecord, 1, 4)), Val(Mid(strRecord, 6, 2)), Val(Mid(strRecord, 9, 2)))))
+                        For j = 11 To Len(strYearRecord) Step 3
+                            yearav = yearav + Math.Abs(Val(Mid(strYearRecord, j, 3)))
                         Next
                         ' This check runs on every call for each record read up to the target
                         ' year, so one bad record shows a message box each time a later date
                         ' is converted.
                         If yearav <> 0 Then    '如果天数不符，则发出警告
-                            MessageBox.Show("阴历" & Mid(chpoav, 1, 4) & "年各月份总天数与全年总天数有差数(" & _
+                            MessageBox.Show("阴历" & Mid(strYearRecord, 1, 4) & "年各月份总天数与全年总天数有差数(" & _
                             IIf(yearav > 0, "多", "小") & LTrim(Str(Math.Abs(yearav))) & "天)", "错误提示", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End If
                     End If
-                    dtime = Mid(clen, 1, 10)  '存放读取的临时数据的阴历起始日期
+                    strNewYearDate = Mid(strRecord, 1, 10)  '存放读取的临时数据的阴历起始日期
                     ' Both sides are fixed-width yyyy/MM/dd, so text order is date order. Str
                     ' puts a leading space on positive numbers, and Right keeps only the
                     ' padded digits: Str(100 + 3) is " 103" and Right(..., 2) is "03". The
                     ' loop stops at the first record that starts after the date, which leaves
-                    ' chpoav on the lunar year containing it.
-                    If StrComp(dtime, Right(Str(10000 + Year(dtmDate)), 4) _
+                    ' strYearRecord on the lunar year containing it.
+                    If StrComp(strNewYearDate, Right(Str(10000 + Year(dtmDate)), 4) _
                     & "/" & Right(Str(100 + Month(dtmDate)), 2) & "/" _
                     & Right(Str(100 + dtmDate.Day), 2), CompareMethod.Text) > 0 Then Exit For  '如果起始日期大于输入的公历日期则exit for
-                    chpoav = clen  '阴历起始日期赋值
-                    clen = ""
+                    strYearRecord = strRecord  '阴历起始日期赋值
+                    strRecord = ""
                 End If
             Next
             ' The "+ 1" makes the new-year day itself day 1. Example: 1998/02/20 is 23 days
             ' after 1998/01/28, so yearav is 24, which falls in month 1.
-            yearav = DateDiff(DateInterval.Day, DateSerial(Val(Mid(chpoav, 1, 4)), Val(Mid(chpoav, 6, 2)), Val(Mid(chpoav, 9, 2))), dtmDate) + 1 '得到具体差数
-            datesum = 0
+            yearav = DateDiff(DateInterval.Day, DateSerial(Val(Mid(strYearRecord, 1, 4)), Val(Mid(strYearRecord, 6, 2)), Val(Mid(strYearRecord, 9, 2))), dtmDate) + 1 '得到具体差数
+            lngMonth = 0
             ' Month tokens are three characters each, starting at position 11: a space or "+"
             ' followed by two digits. A "+" token is the leap month. It does not advance
-            ' datesum, so it keeps the number of the month before it and sets bIsRunMonth.
+            ' lngMonth, so it keeps the number of the month before it and sets bIsRunMonth.
             ' Example for 1998 with yearav 150: subtracting 30, 29, 29, 30 and 29 leaves 3.
             ' The next token is "+29", so the result is leap month 5, day 3.
-            For i = 11 To Len(chpoav) Step 3
-                monthDays = Val(Mid(chpoav, i, 3))
-                If Mid(chpoav, i, 1) = "+" Then
+            For i = 11 To Len(strYearRecord) Step 3
+                monthDays = Val(Mid(strYearRecord, i, 3))
+                If Mid(strYearRecord, i, 1) = "+" Then
                     bIsRunMonth = True
                 Else
                     bIsRunMonth = False
-                    datesum = datesum + 1
+                    lngMonth = lngMonth + 1
                 End If
-                ' datesum and bIsRunMonth describe the month where the loop stops. bIsRunMonth
+                ' lngMonth and bIsRunMonth describe the month where the loop stops. bIsRunMonth
                 ' is reset on every token, so an earlier leap month does not mark a later
                 ' date.
                 If yearav <= monthDays Then Exit For
                 yearav = yearav - monthDays
             Next
-            chyrl = CStr(Now)
+            strNow = CStr(Now)
             '查找日期中间分割字符，目前一般为"-"
-            For i = 0 To Len(chyrl)
+            For i = 0 To Len(strNow)
                 ' The separator is the first non-digit character in the current culture's text
                 ' for Now. It can vary between machines, so callers must read the result by
                 ' position, not by a fixed separator.
-                If "0123456789".IndexOf(chyrl.Substring(i, 1)) < 0 Then
-                    dtm = chyrl.Substring(i, 1)
+                If "0123456789".IndexOf(strNow.Substring(i, 1)) < 0 Then
+                    strSeparator = strNow.Substring(i, 1)
                     Exit For
                 End If
             Next i
             ' The result is always yyyy, separator, two-digit month, separator, two-digit day,
             ' with "+" appended for a leap month. It is therefore 10 or 11 characters long.
-            StrResut += Mid(chpoav, 1, 4) & dtm & _
-                                Right(Str(100 + datesum), 2) & dtm & _
+            StrResult += Mid(strYearRecord, 1, 4) & strSeparator & _
+                                Right(Str(100 + lngMonth), 2) & strSeparator & _
                                 Right(Str(100 + yearav), 2) & IIf(bIsRunMonth, "+", "")
         End If
-        Return StrResut
+        Return StrResult
 
     End Function
 
