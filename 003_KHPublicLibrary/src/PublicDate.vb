@@ -347,33 +347,33 @@ Public NotInheritable Class PublicDate
     End Function
 
     Public Shared Function KhToChineseDateName(ByVal dtmDate As Date) As String
-        Dim chrydate As String
+        Dim strLunarDate As String
         Dim cMonth, cYear, cDay '查询当日起显示农历的月，年，日
         ' The date must lie in 1841–2049. Otherwise the result is an empty string and the
         ' Substring calls below throw.
-        chrydate = KhToChineseDate(dtmDate)
-        cYear = Val(chrydate.Substring(0, 4))
-        cMonth = Val(chrydate.Substring(5, 2))
-        cDay = Val(chrydate.Substring(8, 2))
+        strLunarDate = KhToChineseDate(dtmDate)
+        cYear = Val(strLunarDate.Substring(0, 4))
+        cMonth = Val(strLunarDate.Substring(5, 2))
+        cDay = Val(strLunarDate.Substring(8, 2))
 
-        Dim strsc As String = "农历"
+        Dim strDateName As String = "农历"
         ' The code treats year 4 as 甲子, so (cYear - 4) indexes both stems and branches. The
         ' zodiac list starts at 龙, so its offset of 8 lines it up with the branch. Example:
         ' 1998 gives 1994 Mod 10 = 4 (戊), 1994 Mod 12 = 2 (寅) and 1990 Mod 12 = 10 (虎).
-        strsc = strsc & "甲乙丙丁戊己庚辛壬癸".Substring((cYear - 4) Mod 10, 1)
-        strsc = strsc & "子丑寅卯辰巳午未申酉戌亥".Substring((cYear - 4) Mod 12, 1) & "年"
-        strsc = strsc & "(" & "龙蛇马羊猴鸡狗猪鼠牛虎兔".Substring((cYear - 8) Mod 12, 1) & ")"
+        strDateName = strDateName & "甲乙丙丁戊己庚辛壬癸".Substring((cYear - 4) Mod 10, 1)
+        strDateName = strDateName & "子丑寅卯辰巳午未申酉戌亥".Substring((cYear - 4) Mod 12, 1) & "年"
+        strDateName = strDateName & "(" & "龙蛇马羊猴鸡狗猪鼠牛虎兔".Substring((cYear - 8) Mod 12, 1) & ")"
         ' Only a leap result carries the trailing "+", which is the only way its length can
         ' exceed 10.
-        If chrydate.Length > 10 Then
-            strsc = strsc & "闰"
+        If strLunarDate.Length > 10 Then
+            strDateName = strDateName & "闰"
         End If
         Dim strValue As String = Nothing
         PublicString.KhSubstr("正月,二月,三月,四月,五月,六月,七月,八月,九月,十月,冬月,腊月", ",", strValue, cMonth)
-        strsc += strValue
+        strDateName += strValue
         PublicString.KhSubstr("初一,初二,初三,初四,初五,初六,初七,初八,初九,初十,十一,十二,十三,十四,十五,十六,十七,十八,十九,二十,廿一,廿二,廿三,廿四,廿五,廿六,廿七,廿八,廿九,三十", ",", strValue, cDay)
-        strsc += strValue
-        Return strsc
+        strDateName += strValue
+        Return strDateName
     End Function
 
     Public Shared Function KhToChineseWeekDayName(ByVal dDate As Date) As String
@@ -414,7 +414,7 @@ Public NotInheritable Class PublicDate
     '=================================================================================
     Public Shared Function KhFeastName(ByVal dtmDate As Date) As String
 
-        Dim strFeast As String
+        Dim strLunarDate As String
         Dim intLoopIndex As Integer
         Dim intValue1 As Long
         Dim intValue2 As Long
@@ -454,7 +454,7 @@ Public NotInheritable Class PublicDate
                                 "/" & Right(Str(100 + dtmDate.Day), 2)
 
 
-        strFeast = KhToChineseDate(dtmDate)
+        strLunarDate = KhToChineseDate(dtmDate)
         KhFeastName = ""
         intLoopIndex = 0
 
@@ -506,10 +506,10 @@ Public NotInheritable Class PublicDate
                 End If
 
                 '顺序查找包含在当前农历中的"M03/05"节日
-                If Mid(strValue1, 1, 1) = "M" And StrComp(Mid(strValue1, 2, 5), Replace(Mid(strFeast, 6, 5), Mid(strFeast, 5, 1), "/"), CompareMethod.Text) = 0 Then
+                If Mid(strValue1, 1, 1) = "M" And StrComp(Mid(strValue1, 2, 5), Replace(Mid(strLunarDate, 6, 5), Mid(strLunarDate, 5, 1), "/"), CompareMethod.Text) = 0 Then
                     ' A leap month repeats a month number, so this keeps a lunar holiday from
                     ' being reported again in the leap copy of that month.
-                    If Right(strFeast, 1) <> "+" Then
+                    If Right(strLunarDate, 1) <> "+" Then
                         KhFeastName = KhFeastName & IIf(Len(KhFeastName) = 0, "", ",") & Trim(Mid(strValue1, 8))
                     End If
                 End If
@@ -532,12 +532,12 @@ Public NotInheritable Class PublicDate
     End Function
 
     Public Shared Sub KHDelay(ByVal intMillisecond As Integer)
-        Dim dblTickCount As Integer
+        Dim intStartTickCount As Integer
 
-        dblTickCount = PublicDate.KHTickCount()
+        intStartTickCount = PublicDate.KHTickCount()
         ' DoEvents lets queued window messages, including user input, run during the wait, so
         ' event handlers can re-enter the caller. A zero or negative delay returns at once.
-        Do While PublicDate.KHTickCount() - dblTickCount < intMillisecond
+        Do While PublicDate.KHTickCount() - intStartTickCount < intMillisecond
             System.Windows.Forms.Application.DoEvents()
         Loop
     End Sub
