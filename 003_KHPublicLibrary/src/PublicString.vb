@@ -537,9 +537,9 @@ Public NotInheritable Class PublicString
             intStrNumber = (intStrNumber + 1)
         Next
         If Len(StrReturn) Mod 2 = 0 Then
-            Dim str1 As String = StrReverse(Left(StrReturn, Len(StrReturn) / 2))
-            Dim str2 As String = StrReverse(Right(StrReturn, Len(StrReturn) / 2))
-            StrReturn = str1 + str2
+            Dim strFirstHalf As String = StrReverse(Left(StrReturn, Len(StrReturn) / 2))
+            Dim strSecondHalf As String = StrReverse(Right(StrReturn, Len(StrReturn) / 2))
+            StrReturn = strFirstHalf + strSecondHalf
         End If
         Return StrReturn
     End Function
@@ -558,9 +558,9 @@ Public NotInheritable Class PublicString
         Dim intStrNumber As Integer = 1         '取密钥下标值
         Dim StrReturn As String       '返回字符串
         If Len(strSource) Mod 2 = 0 Then
-            Dim str1 As String = StrReverse(Left(strSource, Len(strSource) / 2))
-            Dim str2 As String = StrReverse(Right(strSource, Len(strSource) / 2))
-            strSource = str1 + str2
+            Dim strFirstHalf As String = StrReverse(Left(strSource, Len(strSource) / 2))
+            Dim strSecondHalf As String = StrReverse(Right(strSource, Len(strSource) / 2))
+            strSource = strFirstHalf + strSecondHalf
         End If
         For intCount As Integer = 1 To Len(strSource)
             StrDecrypt = Mid(strSource, intCount, 1)
