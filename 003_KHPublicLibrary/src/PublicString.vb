@@ -833,13 +833,13 @@ Public NotInheritable Class PublicString
         Dim strTmp As String       '段落字符串
         Dim strFilterInfo As String                         '过滤字符串
         Dim fntFont1 As Font  '中间用于转换区域信息的字体，用于输出多段字符时设置默认值
-        Dim intReturnHeigth As Integer = 0                                                      '当前行已用位置(缩进)
+        Dim intBeginX As Integer = 0                                                            '当前行已用位置(缩进)
         Dim intReturnWidth As Integer                                                           '返回宽度
         Dim intReturnFrom As Integer                                                            '返回纸张起始位置
         Dim intStrCount As Integer, intStrCount1 As Integer, intStrCount2 As Integer    '分段序号,起始分段序号,格式化字符串缩进数
         Dim strParagraphInfo As String, strGroupIsNull As String '段落指令,段落信息
         Dim intRow As Integer               '段落行数
-        Dim intWidth As Integer             '段落行高度
+        Dim intLineHeight As Integer        '段落行高度
         If Len(strSource) > 0 And (FontSource IsNot Nothing) And intPaperWidth > 0 Then
             '获取所有组
             KhStrGetGroup(strSource, strGroupInfo)      '获取所有组
@@ -970,29 +970,29 @@ Public NotInheritable Class PublicString
                         End If
 
                         '获取下一行
-                        If strGroupIsNull.IndexOf("\n") >= 0 And intReturnHeigth > 0 Then
-                            intFlagRow += 1 : intReturnHeigth = 0 '换行后，前一行行号变为下一行号
+                        If strGroupIsNull.IndexOf("\n") >= 0 And intBeginX > 0 Then
+                            intFlagRow += 1 : intBeginX = 0 '换行后，前一行行号变为下一行号
                         End If
 
                         If KHSubstrBetween(strGroupIsNull, "\s", "\", strTmp, 1) Then
-                            intReturnHeigth += KHStringPrintWidth(g, FontSource, CInt(Val(strTmp))) - intReturnFrom
+                            intBeginX += KHStringPrintWidth(g, FontSource, CInt(Val(strTmp))) - intReturnFrom
                         ElseIf KHSubstrBetween(strGroupIsNull, "\l", "\", strTmp, 1) Then
-                            intReturnHeigth = KHStringPrintWidth(g, FontSource, CInt(Val(strTmp))) - intReturnFrom
+                            intBeginX = KHStringPrintWidth(g, FontSource, CInt(Val(strTmp))) - intReturnFrom
                         ElseIf KHSubstrBetween(strGroupIsNull, "\c", "\", strTmp, 1) Then
-                            intReturnHeigth = Int((intPaperWidth - intReturnWidth) / 2) - KHStringPrintWidth(g, FontSource, CInt(Val(strTmp)))
+                            intBeginX = Int((intPaperWidth - intReturnWidth) / 2) - KHStringPrintWidth(g, FontSource, CInt(Val(strTmp)))
                         ElseIf KHSubstrBetween(strGroupIsNull, "\r", "\", strTmp, 1) Then
-                            intReturnHeigth = intPaperWidth - KHStringPrintWidth(g, FontSource, CInt(Val(strTmp))) - intReturnWidth
+                            intBeginX = intPaperWidth - KHStringPrintWidth(g, FontSource, CInt(Val(strTmp))) - intReturnWidth
                         End If
                         '\a,\v,\w Expo
                         If KHSubstrBetween(strGroupIsNull, "\a", "\", strTmp, 1) Then
-                            If intReturnHeigth + intReturnWidth > intPaperWidth Then
-                                If intRow = 0 And intReturnHeigth > 0 And intReturnHeigth + intReturnWidth > intPaperWidth Then
-                                    intFlagRow += 1 : intReturnHeigth = 0
+                            If intBeginX + intReturnWidth > intPaperWidth Then
+                                If intRow = 0 And intBeginX > 0 And intBeginX + intReturnWidth > intPaperWidth Then
+                                    intFlagRow += 1 : intBeginX = 0
                                 End If
 
                                 For intCount1 As Integer = 0 To strFilterInfo.Length - 1
                                     strTmp = strFilterInfo.Substring(0, intCount1 + 1)
-                                    If intReturnHeigth + KHStringPrintWidth(g, fntFont1, strTmp) > intPaperWidth Then
+                                    If intBeginX + KHStringPrintWidth(g, fntFont1, strTmp) > intPaperWidth Then
                                         If KHSubstrBetween(strGroupIsNull, "\v", "\", strTmp, 1) Then
                                             strGroupArrayInfo = "[\v" & strTmp & "\a\n]" & strFilterInfo.Substring(intCount1)
                                         Else
@@ -1027,13 +1027,13 @@ Public NotInheritable Class PublicString
                                 End If
                             End If
                         End If
-                        If strGroupIsNull.IndexOf("\n") < 0 AndAlso intReturnHeigth + intReturnWidth > intPaperWidth Then intFlagRow += 1 : intReturnFrom = intReturnHeigth : intReturnHeigth = 0
+                        If strGroupIsNull.IndexOf("\n") < 0 AndAlso intBeginX + intReturnWidth > intPaperWidth Then intFlagRow += 1 : intReturnFrom = intBeginX : intBeginX = 0
                         ReDim Preserve astrtmp(7, intReturnRow)
                         astrtmp(0, intReturnRow) = strFilterInfo
                         astrtmp(1, intReturnRow) = KhFontToString(fntFont1)
                         astrtmp(2, intReturnRow) = CStr(intFlagRow)
                         astrtmp(3, intReturnRow) = CStr(Int(fntFont1.GetHeight(g) * sngFontMHeigth))
-                        astrtmp(4, intReturnRow) = CStr(intReturnHeigth)
+                        astrtmp(4, intReturnRow) = CStr(intBeginX)
                         astrtmp(5, intReturnRow) = CStr(Int(fntFont1.GetHeight(g)))
                         If fntFont1 IsNot FontSource Then fntFont1.Dispose()
                         astrtmp(6, intReturnRow) = CStr(intReturnWidth)
@@ -1042,13 +1042,13 @@ Public NotInheritable Class PublicString
                         Else
                             astrtmp(7, intReturnRow) = "0"
                         End If
-                        intReturnHeigth += intReturnWidth : intReturnRow += 1
+                        intBeginX += intReturnWidth : intReturnRow += 1
                     End If
                 Loop
                 '将分行打印设置为0
                 If intRowCount < intReturnRow - 1 AndAlso Val(astrtmp(7, intRowCount)) > 0 Then
                     astrtmp(7, intRowCount) = Str(intFlagRow - Val(astrtmp(2, intRowCount)) + 1)
-                    If intReturnHeigth > 0 And Val(astrtmp(7, intRowCount)) > 1 Then intFlagRow += 1 : intReturnHeigth = 0
+                    If intBeginX > 0 And Val(astrtmp(7, intRowCount)) > 1 Then intFlagRow += 1 : intBeginX = 0
                     For intReturnCol = intRowCount + 1 To intReturnRow - 1
                         astrtmp(7, intReturnCol) = "0"
                     Next
@@ -1059,16 +1059,16 @@ Public NotInheritable Class PublicString
             '设置段落行
             intReturnCol = 0        '开始段落行号
             intReturnWidth = CInt(Val(astrtmp(2, intReturnCol)))
-            intWidth = CInt(Val(astrtmp(3, intReturnCol)))
+            intLineHeight = CInt(Val(astrtmp(3, intReturnCol)))
             For intCount As Integer = 0 To intReturnRow - 1
-                If Val(astrtmp(3, intCount)) > intWidth Then intWidth = CInt(Val(astrtmp(3, intCount)))
+                If Val(astrtmp(3, intCount)) > intLineHeight Then intLineHeight = CInt(Val(astrtmp(3, intCount)))
                 If intCount = intReturnRow - 1 OrElse Val(astrtmp(2, intCount + 1)) <> intReturnWidth Then  '设置段落行数
                     For intReturnCol = intReturnCol To intCount
-                        astrtmp(3, intReturnCol) = CStr(intWidth)
+                        astrtmp(3, intReturnCol) = CStr(intLineHeight)
                     Next
                     If intCount < intReturnRow - 1 Then
                         intReturnWidth = CInt(Val(astrtmp(2, intCount + 1)))
-                        intWidth = CInt(Val(astrtmp(3, intCount + 1)))
+                        intLineHeight = CInt(Val(astrtmp(3, intCount + 1)))
                     End If
                 End If
             Next
