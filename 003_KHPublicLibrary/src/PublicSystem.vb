@@ -463,7 +463,6 @@ Public NotInheritable Class PublicSystem
         Dim lngResult As Integer
         Dim lngTemp As Integer
         Dim strClassNameSub As String
-        Dim strTemp As String
 
         ' A file that does not exist returns False, so the "Open" verb is only used on existing
         ' paths.
@@ -479,8 +478,7 @@ Public NotInheritable Class PublicSystem
             ' name. Otherwise the function returns False and launches nothing.
             If KHFindWindowsText(strClassNameSub) = 0 Then
                 lngTemp = 0
-                strTemp = "Open"
-                PublicAPI.ShellExecute(lngTemp, strTemp, strFileName, "", "", SW_SHOWNORMAL)
+                PublicAPI.ShellExecute(lngTemp, "Open", strFileName, "", "", SW_SHOWNORMAL)
                 ' With a positive delay, after the wait WM_CLOSE is posted to the first window
                 ' whose title contains the base name. A delay of zero or less leaves the window
                 ' open. PostMessage does not wait for the window to close.
