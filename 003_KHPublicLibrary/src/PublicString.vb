@@ -1141,16 +1141,16 @@ Public NotInheritable Class PublicString
     '''</summary>
     Public Shared Function KHStringPrintWidth(ByVal g As Graphics, ByVal fnt As Font, ByVal strSource As String, ByVal intWidth As Integer) As String
         If KHStringPrintWidth(g, fnt, strSource) <= intWidth Then Return strSource
-        Dim intLowSubscript As Integer = 0, intTmp As Integer, intHightSubscript As Integer = strSource.Length
+        Dim intLowSubscript As Integer = 0, intTmp As Integer, intHighSubscript As Integer = strSource.Length
         Do
-            intTmp = intLowSubscript + CInt((intHightSubscript - intLowSubscript) / 2)
-            Dim intWdith1 As Integer = KHStringPrintWidth(g, fnt, strSource.Substring(0, intTmp))
-            If intWdith1 = intWidth Then
+            intTmp = intLowSubscript + CInt((intHighSubscript - intLowSubscript) / 2)
+            Dim intPartWidth As Integer = KHStringPrintWidth(g, fnt, strSource.Substring(0, intTmp))
+            If intPartWidth = intWidth Then
                 Exit Do
-            ElseIf intHightSubscript - intLowSubscript = 1 Then
+            ElseIf intHighSubscript - intLowSubscript = 1 Then
                 intTmp = intLowSubscript : Exit Do
-            ElseIf intWdith1 > intWidth Then
-                intHightSubscript = intTmp
+            ElseIf intPartWidth > intWidth Then
+                intHighSubscript = intTmp
             Else
                 intLowSubscript = intTmp
             End If
