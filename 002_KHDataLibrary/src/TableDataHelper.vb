@@ -47,8 +47,8 @@ Public NotInheritable Class TableDataHelper
         Dim j As Integer
 
 
-        If Tabtemp Is Nothing Then
-            Tabtemp = New DataTable()
+        If tabTemp Is Nothing Then
+            tabTemp = New DataTable()
         End If
 
         '增加新列
