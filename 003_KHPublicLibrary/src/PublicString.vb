@@ -1089,7 +1089,7 @@ Public NotInheritable Class PublicString
                 astrtmp1(0, 3) = CStr(Int(New Font("宋体", 10.5).GetHeight(g) * sngFontMHeigth))
                 astrtmp1(0, 4) = "0"
                 astrtmp1(0, 5) = CStr(Int(New Font("宋体", 10.5).GetHeight(g)))
-                astrtmp1(0, 6) = CStr(IIf(astrtmp1(0, 0) = "", 0, KHStringPrintWidth(g, New Font("宋体", 10.5), CStr(astrtmp1(0, 0)))))
+                astrtmp1(0, 6) = CStr(IIf(astrtmp1(0, 0) = "", 0, KHStringPrintWidth(g, New Font("宋体", 10.5), astrtmp1(0, 0))))
                 astrtmp1(0, 7) = "0"
             End If
             Return astrtmp1

@@ -521,7 +521,7 @@ Public NotInheritable Class PublicSystem
         info.ImageableArea.Right = FormSize.cx      'in microns (1/1000 mm)
         info.ImageableArea.Bottom = FormSize.cy     'ditto
 
-        Dim pForm As IntPtr = CType(Marshal.AllocHGlobal(Marshal.SizeOf(info)), IntPtr)
+        Dim pForm As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(info))
         Marshal.StructureToPtr(info, pForm, False)
 
         'Add the form, passing the printer, 
