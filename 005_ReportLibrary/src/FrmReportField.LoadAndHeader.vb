@@ -188,7 +188,7 @@ Partial Public Class FrmReportField
         Dim i, intPageParaLen, intObjLen, intHeaders, intParaLen, intObjectLen, intHeaderNames As Integer
         Dim strHeader As String, strHeaderName As String, strAllHeaderNames() As String
         Dim strHeaderValues As String
-        Dim blnPrint, blnShowPageNum, blnNewLine, blnFrame, blnMultiLine As Boolean
+        Dim blnPrint, blnMultiRow, blnNewLine, blnFrame, blnMultiCol As Boolean
         Dim intCharacter As Integer
         Dim drDataRow As DataRow
         Dim sngLeftSpace, sngLength As Single
@@ -468,14 +468,14 @@ Partial Public Class FrmReportField
                 ' multi-column flag.
                 If PublicString.KHSubstrBetween(strHeaderValues, "\v", "\", strParaValue, 1, True) Then
                     sngLength = Val(strParaValue)
-                    blnMultiLine = True
+                    blnMultiCol = True
                 Else
                     If PublicString.KHSubstrBetween(strHeaderValues, "\w", "\", strParaValue, 1, True) Then
                         sngLength = Val(strParaValue)
                     Else
                         sngLength = 0
                     End If
-                    blnMultiLine = False
+                    blnMultiCol = False
                 End If
                 If PublicString.KHSubstrBetween(strHeaderValues, "\n", "\", strParaValue, 1, True) Then
                     blnNewLine = True
@@ -483,9 +483,9 @@ Partial Public Class FrmReportField
                     blnNewLine = False
                 End If
                 If PublicString.KHSubstrBetween(strHeaderValues, "\a", "\", strParaValue, 1, True) Then
-                    blnShowPageNum = True
+                    blnMultiRow = True
                 Else
-                    blnShowPageNum = False
+                    blnMultiRow = False
                 End If
                 If PublicString.KHSubstrBetween(strHeaderValues, "\f", "\", strParaValue, 1, True) Then
                     blnFrame = True
@@ -548,9 +548,9 @@ Partial Public Class FrmReportField
                 drDataRow.Item("HeaderLeftSpace") = sngLeftSpace.ToString
                 drDataRow.Item("HeaderLength") = sngLength.ToString
                 ' The 多列 column carries the \v flag and the 多行 column carries the \a flag.
-                drDataRow.Item("HeaderMultiCol") = blnMultiLine.ToString
+                drDataRow.Item("HeaderMultiCol") = blnMultiCol.ToString
                 drDataRow.Item("HeaderNextRow") = blnNewLine.ToString
-                drDataRow.Item("HeaderMultiRow") = blnShowPageNum.ToString
+                drDataRow.Item("HeaderMultiRow") = blnMultiRow.ToString
                 drDataRow.Item("HeaderFrame") = blnFrame.ToString
                 drDataRow.Item("HeaderAlign") = strAlign
                 drDataRow.Item("HeaderFont") = strFontVal
