@@ -68,7 +68,7 @@ Partial Public Class FrmReportField
         tabStyleRowToCol = New DataGridTableStyle
         ' Keeps the field list from the previous call on this form, so rows are rebuilt only when
         ' GridRowToColFields changes.
-        Static _str As String = "Start"
+        Static strLastRowToColFields As String = "Start"
 
         '每一个tabStyle必需要有MappingName 
         If tabRowToCol.Columns.Count = 0 Then
@@ -154,7 +154,7 @@ Partial Public Class FrmReportField
         ''用户重新定义了分组的字段
 
 
-        If pd.GridRowToColFields <> _str AndAlso Len(pd.GridRowToColFields) > 0 AndAlso pd.PageTable.Rows.Count > 0 Then
+        If pd.GridRowToColFields <> strLastRowToColFields AndAlso Len(pd.GridRowToColFields) > 0 AndAlso pd.PageTable.Rows.Count > 0 Then
             ' Rebuilt with new rows allowed, as a header item is added (cmdAdd_Click): Mono's DataGrid
             ' keeps a row for the first value.
             tabRowToCol.DefaultView.AllowNew = True
@@ -261,7 +261,7 @@ Partial Public Class FrmReportField
 
             tabGridField = Nothing
         End If
-        _str = pd.GridRowToColFields
+        strLastRowToColFields = pd.GridRowToColFields
 
     End Sub
 

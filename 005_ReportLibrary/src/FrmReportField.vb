@@ -11,7 +11,6 @@ Imports LordeVia.FormEx
 
 Partial Public Class FrmReportField
     Inherits System.Windows.Forms.Form
-    Dim _str As String
 
     Public pd As ReportDocument
     Public strSelectSql As String
