@@ -14,11 +14,11 @@ Partial Public Class FrmReportField
         Dim intRowCount As Integer = tabField.DefaultView.Count - 1
         Dim strDisplayFields(-1) As String
         Dim i, intDisplayFieldsCount As Integer
-        Dim str, str1() As String
+        Dim strFieldName, strMessage() As String
 
         intDisplayFieldsCount = 0 '打印的字段数量
         For i = 0 To intRowCount
-            str = tabField.DefaultView(i).Item("FieldName").ToString
+            strFieldName = tabField.DefaultView(i).Item("FieldName").ToString
             ' Only rows whose FieldCheck text is "true" in any case count as printed. An empty or
             ' null cell reads as unchecked.
             If tabField.DefaultView(i).Item("FieldCheck").ToString.ToLower = "true" Then '只检查Check=True的
@@ -28,8 +28,8 @@ Partial Public Class FrmReportField
                 strDisplayFields(intDisplayFieldsCount) = tabField.DefaultView(i).Item("FieldNameAS").ToString  '显示的中文名称不为空
                 ' A caption of only spaces counts as empty. The first such row stops the check.
                 If Len(Trim(strDisplayFields(intDisplayFieldsCount))) = 0 Then
-                    str1 = New String() {"第", CStr(i + 1), "行（", str, "）的别名为空，不能保存！！！"}
-                    MessageBox.Show(String.Concat(str1), "设置", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    strMessage = New String() {"第", CStr(i + 1), "行（", strFieldName, "）的别名为空，不能保存！！！"}
+                    MessageBox.Show(String.Concat(strMessage), "设置", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Return False
                 End If
                 intDisplayFieldsCount = intDisplayFieldsCount + 1
