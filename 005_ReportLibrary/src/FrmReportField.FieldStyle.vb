@@ -276,7 +276,7 @@ Partial Public Class FrmReportField
             strString1 = pd.GetSelectStyle(strFieldCode & ".IsFormat", pd.GridSelectStyle, "False")
             ' A saved IsFormat flag is kept only for the numeric type names listed. For any other
             ' type it reads as False.
-            tsRow.Item("FieldIsFormat") = ",Int16,Int32,Int64,Single,Decimal,".IndexOf("," & tsRow.Item("FieldType") & ",") >= 0 And strString1.ToLower = "true"
+            tsRow.Item("FieldIsFormat") = ("," & cstrDataTypeNameNumber & ",").IndexOf("," & tsRow.Item("FieldType") & ",") >= 0 And strString1.ToLower = "true"
             strString1 = pd.GetSelectStyle(strFieldCode & ".IsTime", pd.GridSelectStyle, "False")
             ' IsTime is kept only for DateTime columns, whatever the style text says.
             tsRow.Item("FieldIsTime") = pd.PageTable.Columns(intIndex).DataType.Name = cstrDataTypeNameDataTime And strString1.ToLower = "true"
@@ -291,7 +291,7 @@ Partial Public Class FrmReportField
             If Len(strString1) = 0 Then
                 ' Without a saved alignment, the listed numeric types default to right alignment
                 ' and everything else to left.
-                If ",Int16,Int32,Int64,Single,Decimal,".IndexOf("," & pd.PageTable.Columns(intIndex).DataType.Name & ",") >= 0 Then
+                If ("," & cstrDataTypeNameNumber & ",").IndexOf("," & pd.PageTable.Columns(intIndex).DataType.Name & ",") >= 0 Then
                     strString1 = "右对齐"
                 Else
                     strString1 = "左对齐"
@@ -346,7 +346,7 @@ Partial Public Class FrmReportField
             strString1 = pd.GetSelectStyle(strFieldCode & ".Dec", pd.GridSelectStyle, "-1")
             tsRow.Item("FieldDec") = Val(strString1)
             strString1 = pd.GetSelectStyle(strFieldCode & ".IsFormat", pd.GridSelectStyle, "False")
-            tsRow.Item("FieldIsFormat") = ",Int16,Int32,Int64,Single,Decimal,".IndexOf(tsRow.Item("FieldType")) >= 0 And strString1.ToLower = "true"
+            tsRow.Item("FieldIsFormat") = ("," & cstrDataTypeNameNumber & ",").IndexOf(tsRow.Item("FieldType")) >= 0 And strString1.ToLower = "true"
             strString1 = pd.GetSelectStyle(strFieldCode & ".IsTime", pd.GridSelectStyle, "False")
             tsRow.Item("FieldIsTime") = strString1.ToLower = "true"
             strString1 = pd.GetSelectStyle(strFieldCode & ".IsNoRowLine", pd.GridSelectStyle, "False")

@@ -138,7 +138,7 @@ Partial Public Class FrmReportField
             ' A value of 0 decimals is written. Only negative values are left out.
             If tabField.DefaultView(i)("FieldDec") >= 0 Then strSelectStyle = strSelectStyle & IIf(Len(strSelectStyle) = 0, "", ",") & strFieldCode & ".Dec=" & tabField.DefaultView(i)("FieldDec").ToString
             ' The type list is wrapped in commas so only whole type names match.
-            If (",Int16,Int32,Int64,Single,Decimal,".IndexOf("," & tabField.DefaultView(i)("FieldType") & ",") >= 0) And _
+            If (("," & cstrDataTypeNameNumber & ",").IndexOf("," & tabField.DefaultView(i)("FieldType") & ",") >= 0) And _
                 (tabField.DefaultView(i)("FieldIsFormat")) Then
                 strSelectStyle = strSelectStyle & IIf(Len(strSelectStyle) = 0, "", ",") & strFieldCode & ".IsFormat=" & tabField.DefaultView(i)("FieldIsFormat").ToString
             End If
@@ -158,13 +158,12 @@ Partial Public Class FrmReportField
             If Len(tabField.DefaultView(i)("FieldAlign")) > 0 Then
                 strSelectStyle = strSelectStyle & IIf(Len(strSelectStyle) = 0, "", ",") & strFieldCode & ".Align=" & tabField.DefaultView(i)("FieldAlign").ToString
             Else
-                If ",Int16,Int32,Int64,Single,Decimal,".IndexOf("," & tabField.DefaultView(i)("FieldType") & ",") >= 0 Then
+                If ("," & cstrDataTypeNameNumber & ",").IndexOf("," & tabField.DefaultView(i)("FieldType") & ",") >= 0 Then
                     strSelectStyle = strSelectStyle & IIf(Len(strSelectStyle) = 0, "", ",") & strFieldCode & ".Align=右对齐"
                 Else
                     strSelectStyle = strSelectStyle & IIf(Len(strSelectStyle) = 0, "", ",") & strFieldCode & ".Align=左对齐"
                 End If
             End If
-            Call ",Int16,Int32,Int64,Single,Decimal,".IndexOf(tabField.DefaultView(i)("FieldType"))
             '增加请示表达式信息
             strSelectStyle = strSelectStyle & IIf(Len(strSelectStyle) = 0, "", ",") & strFieldCode & ".Expressions=" & tabField.DefaultView(i)("FieldExpressions").ToString
         Next
