@@ -24,23 +24,21 @@ Partial Public Class FrmReportField
     ''' </summary>
     Public Sub FieldBuildStyle()
         Dim tsFieldDefine As DataGridTableStyle = Nothing
-        Dim cboAlign As DataGridBoolColumn = Nothing
-        Dim cboAlign1 As DataGridComboBoxColumn = Nothing
+        Dim dgcChkBox As DataGridBoolColumn = Nothing
+        Dim dgcCbo As DataGridComboBoxColumn = Nothing
         Dim gctFieldName As DataGridTextBoxColumn = Nothing
         Dim tsRow As DataRow = Nothing
 
         Dim intIndex As Integer = 0
         Dim intIndex1 As Integer = 0
         Dim intIndex3 As Integer = 0
-        Dim intIndex2 As Integer = 0
         Dim strFieldCode As String = Nothing
         Dim strFieldName As String = Nothing
         Dim strPrintFields As String = Nothing
         Dim strString1 As String = Nothing
 
-        cboAlign1 = Nothing
         Dim strAlign() As String = Nothing
-        Dim bytLine() As Char = Nothing
+        Dim chrSeparator() As Char = Nothing
         Dim intSubscript As Integer = 0
 
         tsFieldDefine = New DataGridTableStyle
@@ -71,13 +69,13 @@ Partial Public Class FrmReportField
             tabField.Columns("FieldState").DefaultValue = ""
 
 
-            cboAlign = New DataGridBoolColumn
-            cboAlign.MappingName = "FieldCheck"
-            cboAlign.HeaderText = "打印"
-            cboAlign.Width = 40
-            cboAlign.ReadOnly = False
-            cboAlign.AllowNull = False
-            tsFieldDefine.GridColumnStyles.Add(cboAlign)
+            dgcChkBox = New DataGridBoolColumn
+            dgcChkBox.MappingName = "FieldCheck"
+            dgcChkBox.HeaderText = "打印"
+            dgcChkBox.Width = 40
+            dgcChkBox.ReadOnly = False
+            dgcChkBox.AllowNull = False
+            tsFieldDefine.GridColumnStyles.Add(dgcChkBox)
             tabField.Columns("FieldCheck").DefaultValue = "True"
 
             gctFieldName = New DataGridTextBoxColumn
@@ -104,13 +102,13 @@ Partial Public Class FrmReportField
             ' The stored alignment is one of these literal texts. The defaults assigned when the
             ' style has no .Align value must use the same strings, or the drop-down cannot show
             ' them.
-            cboAlign1 = New DataGridComboBoxColumn(strAlign, ComboBoxStyle.DropDownList, True)
-            cboAlign1.MappingName = "FieldAlign"
-            cboAlign1.HeaderText = "对  齐"
-            cboAlign1.Width = 60
-            cboAlign1.ReadOnly = False
-            cboAlign1.NullText = ""
-            tsFieldDefine.GridColumnStyles.Add(cboAlign1)
+            dgcCbo = New DataGridComboBoxColumn(strAlign, ComboBoxStyle.DropDownList, True)
+            dgcCbo.MappingName = "FieldAlign"
+            dgcCbo.HeaderText = "对  齐"
+            dgcCbo.Width = 60
+            dgcCbo.ReadOnly = False
+            dgcCbo.NullText = ""
+            tsFieldDefine.GridColumnStyles.Add(dgcCbo)
             tabField.Columns("FieldAlign").DefaultValue = "左对齐"
 
             gctFieldName = New DataGridTextBoxColumn
@@ -135,42 +133,42 @@ Partial Public Class FrmReportField
             tsFieldDefine.GridColumnStyles.Add(gctFieldName)
             tabField.Columns("FieldDec").DefaultValue = "-1"
 
-            cboAlign = New DataGridBoolColumn
-            cboAlign.MappingName = "FieldIsFormat"
-            cboAlign.HeaderText = "分段"
-            cboAlign.Width = 34
-            cboAlign.ReadOnly = False
-            cboAlign.AllowNull = False
-            tsFieldDefine.GridColumnStyles.Add(cboAlign)
+            dgcChkBox = New DataGridBoolColumn
+            dgcChkBox.MappingName = "FieldIsFormat"
+            dgcChkBox.HeaderText = "分段"
+            dgcChkBox.Width = 34
+            dgcChkBox.ReadOnly = False
+            dgcChkBox.AllowNull = False
+            tsFieldDefine.GridColumnStyles.Add(dgcChkBox)
             tabField.Columns("FieldIsFormat").DefaultValue = "False"
 
 
-            cboAlign = New DataGridBoolColumn
-            cboAlign.MappingName = "FieldIsTime"
-            cboAlign.HeaderText = "时间"
-            cboAlign.Width = 34
-            cboAlign.ReadOnly = False
-            cboAlign.AllowNull = False
-            tsFieldDefine.GridColumnStyles.Add(cboAlign)
+            dgcChkBox = New DataGridBoolColumn
+            dgcChkBox.MappingName = "FieldIsTime"
+            dgcChkBox.HeaderText = "时间"
+            dgcChkBox.Width = 34
+            dgcChkBox.ReadOnly = False
+            dgcChkBox.AllowNull = False
+            tsFieldDefine.GridColumnStyles.Add(dgcChkBox)
             tabField.Columns("FieldIsTime").DefaultValue = "False"
 
 
-            cboAlign = New DataGridBoolColumn
-            cboAlign.MappingName = "FieldIsNoRowLine"
-            cboAlign.HeaderText = "通列"
-            cboAlign.Width = 34
-            cboAlign.ReadOnly = False
-            cboAlign.AllowNull = False
-            tsFieldDefine.GridColumnStyles.Add(cboAlign)
+            dgcChkBox = New DataGridBoolColumn
+            dgcChkBox.MappingName = "FieldIsNoRowLine"
+            dgcChkBox.HeaderText = "通列"
+            dgcChkBox.Width = 34
+            dgcChkBox.ReadOnly = False
+            dgcChkBox.AllowNull = False
+            tsFieldDefine.GridColumnStyles.Add(dgcChkBox)
             tabField.Columns("FieldIsNoRowLine").DefaultValue = "False"
 
-            cboAlign = New DataGridBoolColumn
-            cboAlign.MappingName = "FieldIsNoNull"
-            cboAlign.HeaderText = "非空"
-            cboAlign.Width = 34
-            cboAlign.ReadOnly = False
-            cboAlign.AllowNull = False
-            tsFieldDefine.GridColumnStyles.Add(cboAlign)
+            dgcChkBox = New DataGridBoolColumn
+            dgcChkBox.MappingName = "FieldIsNoNull"
+            dgcChkBox.HeaderText = "非空"
+            dgcChkBox.Width = 34
+            dgcChkBox.ReadOnly = False
+            dgcChkBox.AllowNull = False
+            tsFieldDefine.GridColumnStyles.Add(dgcChkBox)
             tabField.Columns("FieldIsNoNull").DefaultValue = "False"
 
             gctFieldName = New DataGridTextBoxColumn
@@ -380,8 +378,8 @@ Partial Public Class FrmReportField
         intIndex = 0
         Do While True
             intIndex = intIndex + 1
-            bytLine = New Char() {","c}
-            If PublicString.KhSubstr(pd.GridPrintFields, bytLine, strString1, intIndex) = False Then
+            chrSeparator = New Char() {","c}
+            If PublicString.KhSubstr(pd.GridPrintFields, chrSeparator, strString1, intIndex) = False Then
                 Exit Sub
             End If
             If pd.PageTable.Columns.IndexOf(strString1) < 0 Then
