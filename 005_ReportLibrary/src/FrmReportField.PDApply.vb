@@ -17,29 +17,29 @@ Partial Public Class FrmReportField
         Dim strSelectStyle As String = "" '表体中各域的格式说明串
         Dim strPageFooter, strPageHeader As String
         Dim strRowToColCode, strRowToColValue As String
-        Dim strxx As String
+        Dim strItem As String
         '用标题表各行的列内容拼成脚注和页注的字符串加于用印内容的首尾,一行一次
         For i = 0 To tabHeader.DefaultView.Count - 1
-            strxx = ""
+            strItem = ""
             qRowView = tabHeader.DefaultView(i)
             '依次检查分散的标志放在内容串的首部
-            If qRowView("HeaderCheck").ToString = "False" Then strxx &= "\h" '不打印
+            If qRowView("HeaderCheck").ToString = "False" Then strItem &= "\h" '不打印
             ' Val gives 0 for empty or non-numeric text, so a left space is written only when it
             ' is positive.
-            If Val(qRowView("HeaderLeftSpace").ToString) > 0 Then strxx = strxx & "\s" & qRowView("HeaderLeftSpace").ToString '只在开始有数时才加上,否则默认为0
+            If Val(qRowView("HeaderLeftSpace").ToString) > 0 Then strItem = strItem & "\s" & qRowView("HeaderLeftSpace").ToString '只在开始有数时才加上,否则默认为0
             ' Val of empty text is 0, so an empty length still passes this test and emits \v or \w
             ' with no number after it.
             If Val(qRowView("HeaderLength").ToString) >= 0 Then
                 If qRowView("HeaderMultiCol").ToString = "True" Then '能跨列
-                    strxx = strxx & "\v" & qRowView("HeaderLength").ToString '取上一列的列宽
+                    strItem = strItem & "\v" & qRowView("HeaderLength").ToString '取上一列的列宽
                 Else '不能跨列总有长度"0"
-                    strxx = strxx & "\w" & qRowView("HeaderLength").ToString
+                    strItem = strItem & "\w" & qRowView("HeaderLength").ToString
                 End If
             Else '长度为空,即取上一列的列宽
             End If
-            If qRowView("HeaderNextRow").ToString = "True" Then strxx &= "\n" '下一行
-            If qRowView("HeaderMultiRow").ToString = "True" Then strxx &= "\a" '能跨行
-            If qRowView("HeaderFrame").ToString = "True" Then strxx &= "\f" '有边框
+            If qRowView("HeaderNextRow").ToString = "True" Then strItem &= "\n" '下一行
+            If qRowView("HeaderMultiRow").ToString = "True" Then strItem &= "\a" '能跨行
+            If qRowView("HeaderFrame").ToString = "True" Then strItem &= "\f" '有边框
             '检查对齐方式,分别处理右对齐,居中对齐和左对齐
             j = Len(qRowView("HeaderAlign").ToString)
             ' Check the length before Substring so short text does not throw. Any text after the
@@ -47,46 +47,46 @@ Partial Public Class FrmReportField
             ' alignment adds no code.
             If Len(qRowView("HeaderAlign").ToString) >= 3 AndAlso _
                 qRowView("HeaderAlign").ToString.Substring(0, 3) = "右对齐" Then
-                strxx &= "\r"
-                If Len(qRowView("HeaderAlign").ToString) > 3 Then strxx &= qRowView("HeaderAlign").ToString.Substring(3) '有附加的说明串
+                strItem &= "\r"
+                If Len(qRowView("HeaderAlign").ToString) > 3 Then strItem &= qRowView("HeaderAlign").ToString.Substring(3) '有附加的说明串
             Else
                 If Len(qRowView("HeaderAlign").ToString) >= 2 AndAlso _
                     qRowView("HeaderAlign").ToString.Substring(0, 2) = "居中" Then
-                    strxx &= "\c"
-                    If Len(qRowView("HeaderAlign").ToString) > 2 Then strxx &= qRowView("HeaderAlign").ToString.Substring(2) '有附加的说明串
+                    strItem &= "\c"
+                    If Len(qRowView("HeaderAlign").ToString) > 2 Then strItem &= qRowView("HeaderAlign").ToString.Substring(2) '有附加的说明串
                 Else
                     If Len(qRowView("HeaderAlign").ToString) >= 3 AndAlso _
                         qRowView("HeaderAlign").ToString.Substring(0, 3) = "左对齐" Then
-                        strxx &= "\l"
-                        If Len(qRowView("HeaderAlign").ToString) > 3 Then strxx &= qRowView("HeaderAlign").ToString.Substring(3) '有附加的说明串
+                        strItem &= "\l"
+                        If Len(qRowView("HeaderAlign").ToString) > 3 Then strItem &= qRowView("HeaderAlign").ToString.Substring(3) '有附加的说明串
                     End If
                 End If
             End If
             '字体放到说明串的最后,可以不加字体"\t"
-            If Len(qRowView("HeaderFont").ToString) > 0 Then strxx = strxx & "\t" & qRowView("HeaderFont").ToString
+            If Len(qRowView("HeaderFont").ToString) > 0 Then strItem = strItem & "\t" & qRowView("HeaderFont").ToString
             ' Every entry gets a bracketed prefix. For example, an unchecked row with left space
             ' 2, length 10 and "居中" gives "[\h\s2\w10\c]", and a row with no flags gives "[\w]".
-            If Len(strxx) > 0 Then
-                strxx = "[" & strxx & "]"
+            If Len(strItem) > 0 Then
+                strItem = "[" & strItem & "]"
             Else
-                strxx = "[\w]"
+                strItem = "[\w]"
             End If
-            'xx已完成处理最后跟上内容部分,先处理内容
+            'strItem已完成处理最后跟上内容部分,先处理内容
             If qRowView("HeaderExpressions").ToString.IndexOf("[=") >= 0 OrElse qRowView("HeaderExpressions").ToString.IndexOf("[?") >= 0 Then '只要是公式宏就不再加类型,和优先加常规名
                 j = 0
             Else
                 j = 1
             End If
             If j And qRowView("HeaderExpressions").ToString.IndexOf("[+") < 0 Then
-                strxx &= qRowView("HeaderExpressions").ToString
+                strItem &= qRowView("HeaderExpressions").ToString
             Else
-                strxx &= qRowView("HeaderContent").ToString
+                strItem &= qRowView("HeaderContent").ToString
             End If
             ' Any place other than "页头", including empty, goes to the footer.
             If qRowView("HeaderPlace").ToString = "页头" Then
-                strPageHeader = strPageHeader & "{" & strxx & "}"
+                strPageHeader = strPageHeader & "{" & strItem & "}"
             Else
-                strPageFooter = strPageFooter & "{" & strxx & "}"
+                strPageFooter = strPageFooter & "{" & strItem & "}"
             End If
             qRowView = Nothing
         Next
