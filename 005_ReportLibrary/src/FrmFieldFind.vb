@@ -307,7 +307,6 @@ Public Class FrmFieldFind
     End Sub
 
     Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSave.Click
-        Dim strButtonText As String
         Dim strConditionName As String
         Dim strValue As String
         If ResourceManage Is Nothing Then
@@ -381,7 +380,7 @@ BeginEditName:
         End If
     End Sub
 
-    Private Sub FrmFind_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrmFieldFind_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         LvwConditionList.FullRowSelect = True
         LvwConditionList.MultiSelect = True
 
@@ -559,7 +558,7 @@ BeginEditName:
         End With
     End Sub
 
-    Private Sub TxtFieldValue_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles chcFieldValue.KeyPress
+    Private Sub chcFieldValue_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles chcFieldValue.KeyPress
         If e.KeyChar = ChrW(Keys.Enter) And cmdAdd.Enabled = True Then
             cmdAdd_Click(sender, Nothing)
             chcFieldValue.Value = ""
