@@ -18,7 +18,7 @@ Public Class FrmReportPage
     ''' Load makes the font boxes read-only, so these dialogs are the only way to change them.
     ''' Cancelling leaves the text as it was.
     ''' </summary>
-    Private Sub btnChangeFont_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTitle.Click
+    Private Sub btnTitle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTitle.Click
         Dim fd As New FontDialog
         fd.Font = KhStringToFont(Me.txtFontTitle.Text, "宋体,10.5")
         If fd.ShowDialog = DialogResult.OK Then
@@ -245,7 +245,6 @@ Public Class FrmReportPage
     ''' </summary>
     Private Function GetPaperSize(ByVal strPaperName As String) As PaperSize
         Dim p As New PrintDocument
-        Dim result As PaperSize = Nothing
         Try
             p.PrinterSettings.PrinterName = Me.cobPrinterName.Text
             For Each dgItem As PaperSize In p.PrinterSettings.PaperSizes
@@ -256,7 +255,7 @@ Public Class FrmReportPage
         Catch ex As Exception
             MessageBox.Show("设置新打印机错误:" & ex.Message & vbLf & ex.StackTrace, "页面设置", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
-        Return result
+        Return Nothing
     End Function
     Private Sub PaperLandscape_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadPaperLandscape1.CheckedChanged, RadPaperLandscape2.CheckedChanged
         ' The first call only caches the two pictures and clears the designer images, so it never
