@@ -60,7 +60,7 @@ namespace UpdateEr
 		}
 		private void loadFile(){
 		
-			string strLoandUrlStr = "";
+			string strUpdateList = "";
 			string IP = System.Configuration.ConfigurationManager.AppSettings["UpdateServer"] ?? "203.0.113.10";
 			string host = "http://" + IP +"/AMS/ClientFiles/";
 			try
@@ -72,7 +72,7 @@ namespace UpdateEr
 				Stream datastream=response.GetResponseStream();
 				StreamReader reader=new StreamReader(datastream,System.Text.Encoding.GetEncoding("GB2312"));
 				 
-				strLoandUrlStr=reader.ReadToEnd().ToString();
+				strUpdateList=reader.ReadToEnd().ToString();
 				 
 				reader.Close();
 			}
@@ -86,11 +86,10 @@ namespace UpdateEr
 				return;
 			}
 
-			int verIndex=strLoandUrlStr.IndexOf("]");
-			string version=strLoandUrlStr.Substring(1,verIndex-1).ToString();
+			int verIndex=strUpdateList.IndexOf("]");
+			string version=strUpdateList.Substring(1,verIndex-1).ToString();
 				
-			string strLoandUrlStr1=strLoandUrlStr.Substring(verIndex+2,strLoandUrlStr.Length-1-verIndex-2);
-			string fileList=strLoandUrlStr1;
+			string fileList=strUpdateList.Substring(verIndex+2,strUpdateList.Length-1-verIndex-2);
 			string[] split = fileList.Split(new Char [] {','});
 			try
 			{
