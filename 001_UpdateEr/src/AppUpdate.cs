@@ -72,13 +72,13 @@ namespace UpdateEr
 				Stream datastream=response.GetResponseStream();
 				StreamReader reader=new StreamReader(datastream,System.Text.Encoding.GetEncoding("GB2312"));
 				 
-				strUpdateList=reader.ReadToEnd().ToString();
+				strUpdateList=reader.ReadToEnd();
 				 
 				reader.Close();
 			}
 			catch(Exception exp) 
 			{
-				MessageBox.Show("升级检查时遇到错误，请关闭窗口重试。\n\n错误信息：" + exp.Message.ToString());
+				MessageBox.Show("升级检查时遇到错误，请关闭窗口重试。\n\n错误信息：" + exp.Message);
 				Process p=new Process();
 				p.StartInfo.FileName=Path.Combine(Application.StartupPath,"QUATEVIO.exe");
 				p.Start();
@@ -87,7 +87,7 @@ namespace UpdateEr
 			}
 
 			int verIndex=strUpdateList.IndexOf("]");
-			string version=strUpdateList.Substring(1,verIndex-1).ToString();
+			string version=strUpdateList.Substring(1,verIndex-1);
 				
 			string fileList=strUpdateList.Substring(verIndex+2,strUpdateList.Length-1-verIndex-2);
 			string[] split = fileList.Split(new Char [] {','});
@@ -95,10 +95,10 @@ namespace UpdateEr
 			{
 
 				for(int i=0;i<split.Length;i++){
-					string curFileName=split[i].ToString();
+					string curFileName=split[i];
 					this.Invoke((MethodInvoker)delegate { this.label2.Text="正在更新："+ curFileName ; });
 					if(curFileName!="" && !curFileName.ToUpper().Equals("UPDATE.EXE")){
-						string url = host + "/" + split[i].ToString();
+						string url = host + "/" + split[i];
 						WebClient client = new WebClient();
 						client.DownloadFile(url, GetLocalPath(curFileName));
 					}
@@ -114,7 +114,7 @@ namespace UpdateEr
 				if(MessageBox.Show("下载升级文件时出错，请退出系统并手动下载升级文件！\r\n\r\n升级方法：\r\n1、下载压缩文件：" +
 					updateFileURL + "；\r\n2、将文件解压缩到：" + Application.StartupPath + 
 					"\\；\r\n3、重启软件。\r\n\r\n------------------------------------------\r\n错误信息："+
-					exp.Message.ToString() ,"下载升级文件出错，请手动下载升级文件！")== DialogResult.OK){
+					exp.Message ,"下载升级文件出错，请手动下载升级文件！")== DialogResult.OK){
 
 					Process p=new Process();
 					p.StartInfo.FileName = "iexplore.exe";

@@ -49,7 +49,7 @@ namespace UpdateEr
 				}
 				catch(System.Exception ex)
 				{
-					throw new Exception(ex.Message.ToString());
+					throw new Exception(ex.Message);
 				}
 			}
 			else
@@ -145,7 +145,7 @@ namespace UpdateEr
 				}
 				catch (System.Exception error) 
 				{
-					return error.Message.ToString();
+					return error.Message;
 				}
 			}
 			#endregion
@@ -278,7 +278,7 @@ namespace UpdateEr
 						if(hideColumn!=null)
 						{
 							for(int k=0;k<hideColumn.Length;k++){
-								if(hideColumn[k].ToString().Equals(dataColumn.ColumnName))
+								if(hideColumn[k].Equals(dataColumn.ColumnName))
 									isHide=true;
 							}
 						}
