@@ -105,13 +105,12 @@ namespace UpdateEr
 			#region 字符加密处理
 			public static string DeCode(string keyChr,string strText)
 			{
-				string strEncrKey = keyChr;
 				byte[] byKey = new byte[0];
 				byte[] IV = {0x12, 0x34, 0x56, 0x78, 0x90, 0xab, 0xcd, 0xef};
 				byte[] inputByteArray=new byte[strText.Length];
 				try 
 				{
-					byKey = System.Text.ASCIIEncoding.UTF8.GetBytes( strEncrKey.Substring( 0, 8 ) );
+					byKey = System.Text.ASCIIEncoding.UTF8.GetBytes( keyChr.Substring( 0, 8 ) );
 					DESCryptoServiceProvider des = new DESCryptoServiceProvider();
 					inputByteArray = Convert.FromBase64String( strText );
 					MemoryStream ms = new MemoryStream();
@@ -129,12 +128,11 @@ namespace UpdateEr
 
 			public static string Encode(string keyChr,string strText)
 			{
-				string strEncrKey = keyChr;
 				byte[] byKey= new byte[0]; 
 				byte[] IV = {0x12, 0x34, 0x56, 0x78, 0x90, 0xab, 0xcd, 0xef};
 				try 
 				{
-					byKey = System.Text.ASCIIEncoding.UTF8.GetBytes( strEncrKey.Substring( 0, 8 ) );
+					byKey = System.Text.ASCIIEncoding.UTF8.GetBytes( keyChr.Substring( 0, 8 ) );
 					DESCryptoServiceProvider des = new DESCryptoServiceProvider();
 					byte[] inputByteArray = Encoding.UTF8.GetBytes( strText );
 					MemoryStream ms = new MemoryStream();
