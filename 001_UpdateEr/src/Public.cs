@@ -175,7 +175,7 @@ namespace UpdateEr
 								case 0:
 									return "31";
 								case 1:
-									int year=Int32.Parse(System.DateTime.Now.Year.ToString());
+									int year=System.DateTime.Now.Year;
 									if(year%4==0)
 										return "29";
 									else
