@@ -14,16 +14,16 @@ namespace QUATEVIO
 
 		public static bool DbIsAvailable()
 		{
-			bool tag = true;
+			bool isAvailable = true;
 			try
 			{
 				Public.Conn(Public.configXml.Rows[0]["SqlServer"].ToString(),Public.configXml.Rows[0]["SqlUser"].ToString(),Public.DeCode("ESST_PWD",Public.configXml.Rows[0]["SqlPwd"].ToString()));
 			}
 			catch
 			{
-				tag = false;
+				isAvailable = false;
 			}
-			return tag;
+			return isAvailable;
 		}
 
 		public static DataTable TodayItem(string startDate,string endDate)
@@ -314,7 +314,7 @@ namespace QUATEVIO
 
 		public static string SaveSelected(string alertDate,string itemClassID,string doUserID,string doDateTime,string doIP)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -328,21 +328,21 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string SaveSelected_(string itemClassID,string doUserID,string doDateTime)
 		{
-			string tag = "OK";
-			string tag2 = DeleteSelected_(itemClassID,doUserID,doDateTime);
-			if(tag2!="OK")
-				throw new Exception(tag2);
+			string result = "OK";
+			string deleteResult = DeleteSelected_(itemClassID,doUserID,doDateTime);
+			if(deleteResult!="OK")
+				throw new Exception(deleteResult);
 			Public.conn.Open();
 			try
 			{
@@ -355,18 +355,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string DeleteSelected_(string itemClassID,string doUserID,string doDateTime)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -380,18 +380,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string DeleteSelected(string alertDate,string itemClassID,string doUserID,string doDateTime,string doIP)
 		{
-			string tag = "OK";
+			string result = "OK";
 
 			try
 			{
@@ -410,9 +410,9 @@ namespace QUATEVIO
 			catch(Exception eee)
 			{
 				Public.conn.Close();
-				tag = eee.Message.ToString();
+				result = eee.Message.ToString();
 			}
-			return tag;
+			return result;
 		}
 
 		public static DataSet Results(string startDate,string endDate,string itemClassID,string userID,string ipAddress)
@@ -423,7 +423,7 @@ namespace QUATEVIO
 
 		public static bool UserIsRight(string userName,string pwd)
 		{
-			bool tag = true;
+			bool isRight = true;
 
 			string dbinfo = Public.usersDbInfo;
 			string[] info = dbinfo.Split((@"|").ToCharArray());
@@ -439,10 +439,10 @@ namespace QUATEVIO
 			{
 			}
 			else
-				tag = false;
+				isRight = false;
 			conn.Close();
 			ds=null;
-			return tag;
+			return isRight;
 		}
 
 		public static string SaveUserIP(string userName,string userIP)
@@ -572,7 +572,7 @@ namespace QUATEVIO
 
 		public static string UpdateAlertTime(string startTime,string endTime,string isMod)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -584,13 +584,13 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static DataTable GetTodaySelected(string userID)
@@ -630,7 +630,7 @@ namespace QUATEVIO
 
 		public static string CheckUsersDBConn()
 		{
-			string tag = "OK";
+			string result = "OK";
 			try
 			{
 				string dbinfo = Public.usersDbInfo;
@@ -642,9 +642,9 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message.ToString();
 			}
-			return tag;
+			return result;
 		}
 
 		public static DataSet UsersIPs(string userID,string userIP)
@@ -666,7 +666,7 @@ namespace QUATEVIO
 
 		public static string DelUserIp(string autoID)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -676,18 +676,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string UpdateUserAdmin(string autoID,string isAdmin)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -698,13 +698,13 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static bool CheckUserIsAdmin(string userID)
@@ -747,7 +747,7 @@ namespace QUATEVIO
 
 		public static string UpdateAdminRuleCode(string userName,string rcs)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -762,18 +762,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string DeleteAdminRuleCode(string userName)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -783,18 +783,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string SaveEditLog(string doDate,string results,string userName,string doUserName)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -809,18 +809,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message.ToString();
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string[] GetLastEditLog(string userName,string doDate)
 		{
-			string[] tag = null;
+			string[] result = null;
 
 			SqlDataAdapter da = new SqlDataAdapter("select top 1 * from ESST_MAS_EditLog where userName = @userName and doDate > = @dayStart and doDate <= @dayEnd order by doDate desc",Public.conn);
 			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
@@ -830,11 +830,11 @@ namespace QUATEVIO
 			da.Fill(ds,"el");
 			if(ds.Tables[0].Rows.Count==1)
 			{
-				tag = new string[2];
-				tag[0]=ds.Tables[0].Rows[0]["doUserName"].ToString()+"("+ds.Tables[0].Rows[0]["doRealName"].ToString()+")";
+				result = new string[2];
+				result[0]=ds.Tables[0].Rows[0]["doUserName"].ToString()+"("+ds.Tables[0].Rows[0]["doRealName"].ToString()+")";
 
 			}
-			return tag;
+			return result;
 		}
 	}
 }
