@@ -328,7 +328,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message;
 			}
 			finally
 			{
@@ -355,7 +355,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message;
 			}
 			finally
 			{
@@ -380,7 +380,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message;
 			}
 			finally
 			{
@@ -410,7 +410,7 @@ namespace QUATEVIO
 			catch(Exception eee)
 			{
 				Public.conn.Close();
-				result = eee.Message.ToString();
+				result = eee.Message;
 			}
 			return result;
 		}
@@ -428,7 +428,7 @@ namespace QUATEVIO
 			string dbinfo = Public.usersDbInfo;
 			string[] info = dbinfo.Split((@"|").ToCharArray());
 
-			SqlConnection conn = new SqlConnection(info[0].ToString());
+			SqlConnection conn = new SqlConnection(info[0]);
 			SqlDataAdapter da = new SqlDataAdapter("select * from account where email=@userName and password=@pwd",conn);
 			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
 			da.SelectCommand.Parameters.AddWithValue("@pwd",pwd ?? "");
@@ -470,7 +470,7 @@ namespace QUATEVIO
 			catch(Exception eee)
 			{
 				Public.conn.Close();
-				return eee.Message.ToString();
+				return eee.Message;
 			}
 		}
 
@@ -502,7 +502,7 @@ namespace QUATEVIO
 			string dbinfo = Public.usersDbInfo;
 			string[] info = dbinfo.Split((@"|").ToCharArray());
 
-			SqlConnection conn = new SqlConnection(info[0].ToString());
+			SqlConnection conn = new SqlConnection(info[0]);
 			SqlDataAdapter da = new SqlDataAdapter("select * from account where email=@userName",conn);
 			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
 			DataSet ds = new DataSet();
@@ -520,9 +520,9 @@ namespace QUATEVIO
 		{
 			string dbinfo = Public.usersDbInfo;
 			string[] info = dbinfo.Split((@"|").ToCharArray());
-			SqlConnection conn = new SqlConnection(info[0].ToString());
+			SqlConnection conn = new SqlConnection(info[0]);
 			conn.Open();
-			SqlDataAdapter da = new SqlDataAdapter(info[4].ToString(),conn);
+			SqlDataAdapter da = new SqlDataAdapter(info[4],conn);
 			DataSet ds = new DataSet();
 			try
 			{
@@ -584,7 +584,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
@@ -636,13 +636,13 @@ namespace QUATEVIO
 				string dbinfo = Public.usersDbInfo;
 				string[] info = dbinfo.Split((@"|").ToCharArray());
 
-				SqlConnection conn = new SqlConnection(info[0].ToString());
+				SqlConnection conn = new SqlConnection(info[0]);
 				conn.Open();
 				conn.Close();
 			}
 			catch(Exception eee)
 			{
-				result = eee.Message.ToString();
+				result = eee.Message;
 			}
 			return result;
 		}
@@ -676,7 +676,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
@@ -698,7 +698,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
@@ -740,7 +740,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				throw new Exception("无法获取管理员权限代码，操作不能继续！\n\n系统异常信息为："+eee.Message.ToString());
+				throw new Exception("无法获取管理员权限代码，操作不能继续！\n\n系统异常信息为："+eee.Message);
 			}
 			return ruleCode;
 		}
@@ -762,7 +762,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
@@ -783,7 +783,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
@@ -809,7 +809,7 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				result = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
