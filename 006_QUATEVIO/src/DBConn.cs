@@ -425,8 +425,7 @@ namespace QUATEVIO
 		{
 			bool isRight = true;
 
-			string dbinfo = Public.usersDbInfo;
-			string[] info = dbinfo.Split((@"|").ToCharArray());
+			string[] info = Public.usersDbInfo.Split((@"|").ToCharArray());
 
 			SqlConnection conn = new SqlConnection(info[0]);
 			SqlDataAdapter da = new SqlDataAdapter("select * from account where email=@userName and password=@pwd",conn);
@@ -499,8 +498,7 @@ namespace QUATEVIO
 		public static string GetUserRealName(string userName)
 		{
 			string realname = "";
-			string dbinfo = Public.usersDbInfo;
-			string[] info = dbinfo.Split((@"|").ToCharArray());
+			string[] info = Public.usersDbInfo.Split((@"|").ToCharArray());
 
 			SqlConnection conn = new SqlConnection(info[0]);
 			SqlDataAdapter da = new SqlDataAdapter("select * from account where email=@userName",conn);
@@ -518,8 +516,7 @@ namespace QUATEVIO
 
 		public static DataSet GetAllUsers()
 		{
-			string dbinfo = Public.usersDbInfo;
-			string[] info = dbinfo.Split((@"|").ToCharArray());
+			string[] info = Public.usersDbInfo.Split((@"|").ToCharArray());
 			SqlConnection conn = new SqlConnection(info[0]);
 			conn.Open();
 			SqlDataAdapter da = new SqlDataAdapter(info[4],conn);
@@ -633,8 +630,7 @@ namespace QUATEVIO
 			string result = "OK";
 			try
 			{
-				string dbinfo = Public.usersDbInfo;
-				string[] info = dbinfo.Split((@"|").ToCharArray());
+				string[] info = Public.usersDbInfo.Split((@"|").ToCharArray());
 
 				SqlConnection conn = new SqlConnection(info[0]);
 				conn.Open();
