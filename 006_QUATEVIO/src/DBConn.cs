@@ -73,33 +73,33 @@ namespace QUATEVIO
 					al.Add(dr["doUserID"].ToString());
 			}
 
-			int bf2 = 0;
-			int bf3 = 0;
-			int bf4 = 0;
+			int breakfastTotal = 0;
+			int lunchTotal = 0;
+			int dinnerTotal = 0;
 			for(int i = 0;i<al.Count;i++)
 			{
 				DataRow dr = dt.NewRow();
-				String dataRow = al[i].ToString();
-				dr[0]=GetUserRealName(dataRow)+"/"+dataRow;
+				String userID = al[i].ToString();
+				dr[0]=GetUserRealName(userID)+"/"+userID;
 
 				foreach(DataRow dr2 in rsDB.Tables[0].Rows)
 				{
-					if(dr2["doUserID"].ToString() == dataRow)
+					if(dr2["doUserID"].ToString() == userID)
 					{
 						if(dr2["itemClassID"].ToString()=="001")
 						{
 							dr[1]="√";
-							bf2++;
+							breakfastTotal++;
 						}
 						else if(dr2["itemClassID"].ToString()=="002")
 						{
 							dr[2]="√";
-							bf3++;
+							lunchTotal++;
 						}
 						else if(dr2["itemClassID"].ToString()=="003")
 						{
 							dr[3]="√";
-							bf4++;
+							dinnerTotal++;
 						}
 					}
 				}
@@ -108,9 +108,9 @@ namespace QUATEVIO
 
 			DataRow dr1 = dt.NewRow();
 			dr1[0]="合计";
-			dr1[1]=bf2.ToString();
-			dr1[2]=bf3.ToString();
-			dr1[3]=bf4.ToString();
+			dr1[1]=breakfastTotal.ToString();
+			dr1[2]=lunchTotal.ToString();
+			dr1[3]=dinnerTotal.ToString();
 			dt.Rows.Add(dr1);
 
 			return dt;
@@ -163,9 +163,9 @@ namespace QUATEVIO
 			DateTime startdt = Convert.ToDateTime(startDate);
 			DateTime enddt = Convert.ToDateTime(endDate);
 
-			int c2n = 0;
-			int c3n = 0;
-			int c4n = 0;
+			int breakfastTotal = 0;
+			int lunchTotal = 0;
+			int dinnerTotal = 0;
 			for(DateTime dt2 = startdt;dt2 <= enddt; dt2 = dt2.AddDays(1))
 			{
 				DataRow dr = dt.NewRow();
@@ -182,17 +182,17 @@ namespace QUATEVIO
 						if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="001")
 						{
 							dr["早餐"]="√";
-							c2n++;
+							breakfastTotal++;
 						}
 						else if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="002")
 						{
 							dr["午餐"]="√";
-							c3n++;
+							lunchTotal++;
 						}
 						else if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="003")
 						{
 							dr["晚餐"]="√";
-							c4n++;
+							dinnerTotal++;
 						}
 						dr["确认时间"]=ds.Tables[0].Rows[bi]["doDateTime"].ToString();
 					}
@@ -207,9 +207,9 @@ namespace QUATEVIO
 			DataRow dr2 = dt.NewRow();
 			dr2["日期"]="合计";
 			dr2["姓名/内网用户名"]="";
-			dr2["早餐"]=c2n.ToString();
-			dr2["午餐"]=c3n.ToString();
-			dr2["晚餐"]=c4n.ToString();
+			dr2["早餐"]=breakfastTotal.ToString();
+			dr2["午餐"]=lunchTotal.ToString();
+			dr2["晚餐"]=dinnerTotal.ToString();
 			dr2["确认时间"]="";
 			dt.Rows.Add(dr2);
 
@@ -239,9 +239,9 @@ namespace QUATEVIO
 
 			int endDay = DateTime.DaysInMonth(date.Year, date.Month);
 
-			int b1 = 0;
-			int b2 = 0;
-			int b3 = 0;
+			int breakfastTotal = 0;
+			int lunchTotal = 0;
+			int dinnerTotal = 0;
 			for(int i = 1;i<=endDay;i++)
 			{
 				DataRow dr = dt.NewRow();
@@ -258,9 +258,9 @@ namespace QUATEVIO
 					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
 				DataSet ds = new DataSet();
 				da.Fill(ds,"NCS");
-				int bf1 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
-				b1 = b1+bf1;
-				dr["早 餐 "]=bf1;
+				int breakfasts = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				breakfastTotal = breakfastTotal+breakfasts;
+				dr["早 餐 "]=breakfasts;
 
 				sql = "select count(*) as NC from ESST_MAS_Results where itemClassID = '002' and  doDateTime >= '"+itemDate+" 0:00:00' and doDateTime <= '"+itemDate+" 23:59:59'";
 				if(userID!=null)
@@ -270,9 +270,9 @@ namespace QUATEVIO
 					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
 				ds = new DataSet();
 				da.Fill(ds,"NCS");
-				int bf2 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
-				b2 = b2+bf2;
-				dr["午 餐 "]=bf2;
+				int lunches = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				lunchTotal = lunchTotal+lunches;
+				dr["午 餐 "]=lunches;
 
 				sql = "select count(*) as NC from ESST_MAS_Results where itemClassID = '003' and  doDateTime >= '"+itemDate+" 0:00:00' and doDateTime <= '"+itemDate+" 23:59:59'";
 				if(userID!=null)
@@ -282,9 +282,9 @@ namespace QUATEVIO
 					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
 				ds = new DataSet();
 				da.Fill(ds,"NCS");
-				int bf3 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
-				b3 = b3+bf3;
-				dr["晚 餐 "]=bf3;
+				int dinners = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				dinnerTotal = dinnerTotal+dinners;
+				dr["晚 餐 "]=dinners;
 
 				dt.Rows.Add(dr);
 
@@ -292,9 +292,9 @@ namespace QUATEVIO
 
 			DataRow dr2 = dt.NewRow();
 			dr2["日期"]="合计";
-			dr2["晚 餐 "]=b3;
-			dr2["早 餐 "]=b1;
-			dr2["午 餐 "]=b2;
+			dr2["晚 餐 "]=dinnerTotal;
+			dr2["早 餐 "]=breakfastTotal;
+			dr2["午 餐 "]=lunchTotal;
 			dt.Rows.Add(dr2);
 
 			DataSet results = new DataSet();
