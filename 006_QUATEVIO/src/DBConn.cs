@@ -166,18 +166,18 @@ namespace QUATEVIO
 			int breakfastTotal = 0;
 			int lunchTotal = 0;
 			int dinnerTotal = 0;
-			for(DateTime dt2 = startdt;dt2 <= enddt; dt2 = dt2.AddDays(1))
+			for(DateTime day = startdt;day <= enddt; day = day.AddDays(1))
 			{
 				DataRow dr = dt.NewRow();
-				string v5Text = dt2.Year.ToString()+"-"+dt2.Month.ToString()+"-"+dt2.Day.ToString();
+				string dayText = day.Year.ToString()+"-"+day.Month.ToString()+"-"+day.Day.ToString();
 
-				DateTime dtDB1 = Convert.ToDateTime(v5Text+" 0:00:00");
-				DateTime dtDB2 = Convert.ToDateTime(v5Text+" 23:59:59");
+				DateTime dayStart = Convert.ToDateTime(dayText+" 0:00:00");
+				DateTime dayEnd = Convert.ToDateTime(dayText+" 23:59:59");
 
 				for(int bi = 0;bi<ds.Tables[0].Rows.Count;bi++)
 				{
 					DateTime dtTem = Convert.ToDateTime(ds.Tables[0].Rows[bi]["doDateTime"].ToString());
-					if(dtTem>dtDB1 && dtTem<dtDB2)
+					if(dtTem>dayStart && dtTem<dayEnd)
 					{
 						if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="001")
 						{
@@ -198,7 +198,7 @@ namespace QUATEVIO
 					}
 				}
 				
-				dr["日期"]=v5Text;
+				dr["日期"]=dayText;
 				dr["姓名/内网用户名"]=userID+"("+username+")";
 				
 				dt.Rows.Add(dr);
@@ -400,8 +400,8 @@ namespace QUATEVIO
 			sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
 			sc.ExecuteNonQuery();
 
-			string v5Text = GetServerTime().Date.AddDays(1).ToString();
-			sc = new SqlCommand("delete from ESST_MAS_Results where doUserID=@doUserID and doDateTime >= '"+v5Text+"' and doDateTime <= '"+v5Text.Replace(" 0:00:00","")+" 23:59:59' and itemClassID='001'",Public.conn);
+			string nextDayText = GetServerTime().Date.AddDays(1).ToString();
+			sc = new SqlCommand("delete from ESST_MAS_Results where doUserID=@doUserID and doDateTime >= '"+nextDayText+"' and doDateTime <= '"+nextDayText.Replace(" 0:00:00","")+" 23:59:59' and itemClassID='001'",Public.conn);
 			sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
 			sc.ExecuteNonQuery();
 
@@ -592,10 +592,10 @@ namespace QUATEVIO
 
 		public static DataTable GetTodaySelected(string userID)
 		{
-			string v5Text = GetServerTime().Date.ToString().Replace(" 0:00:00","");
-			string v6Text = GetServerTime().Date.AddDays(1).ToString().Replace(" 0:00:00","");
+			string dayText = GetServerTime().Date.ToString().Replace(" 0:00:00","");
+			string nextDayText = GetServerTime().Date.AddDays(1).ToString().Replace(" 0:00:00","");
 
-			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+v5Text+" 0:00:00' and doDateTime <= '"+v5Text+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+v6Text+" 0:00:00' and doDateTime <= '"+v6Text+" 23:59:59')";
+			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+dayText+" 0:00:00' and doDateTime <= '"+dayText+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+nextDayText+" 0:00:00' and doDateTime <= '"+nextDayText+" 23:59:59')";
 			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
 			da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
 			DataSet ds = new DataSet();
@@ -605,10 +605,10 @@ namespace QUATEVIO
 
 		public static DataTable GetDaySelected(string userID,DateTime date)
 		{
-			string v5Text = date.Date.ToString().Replace(" 0:00:00","");
-			string v6Text = date.Date.AddDays(1).ToString().Replace(" 0:00:00","");
+			string dayText = date.Date.ToString().Replace(" 0:00:00","");
+			string nextDayText = date.Date.AddDays(1).ToString().Replace(" 0:00:00","");
 
-			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+v5Text+" 0:00:00' and doDateTime <= '"+v5Text+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+v6Text+" 0:00:00' and doDateTime <= '"+v6Text+" 23:59:59')";
+			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+dayText+" 0:00:00' and doDateTime <= '"+dayText+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+nextDayText+" 0:00:00' and doDateTime <= '"+nextDayText+" 23:59:59')";
 			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
 			da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
 			DataSet ds = new DataSet();
