@@ -14,16 +14,16 @@ namespace QUATEVIO
 
 		public static bool DbIsAvailable()
 		{
-			bool tag = true;
+			bool isAvailable = true;
 			try
 			{
 				Public.Conn(Public.configXml.Rows[0]["SqlServer"].ToString(),Public.configXml.Rows[0]["SqlUser"].ToString(),Public.DeCode("ESST_PWD",Public.configXml.Rows[0]["SqlPwd"].ToString()));
 			}
 			catch
 			{
-				tag = false;
+				isAvailable = false;
 			}
-			return tag;
+			return isAvailable;
 		}
 
 		public static DataTable TodayItem(string startDate,string endDate)
@@ -73,33 +73,33 @@ namespace QUATEVIO
 					al.Add(dr["doUserID"].ToString());
 			}
 
-			int bf2 = 0;
-			int bf3 = 0;
-			int bf4 = 0;
+			int breakfastTotal = 0;
+			int lunchTotal = 0;
+			int dinnerTotal = 0;
 			for(int i = 0;i<al.Count;i++)
 			{
 				DataRow dr = dt.NewRow();
-				String dataRow = al[i].ToString();
-				dr[0]=GetUserRealName(dataRow)+"/"+dataRow;
+				String userID = al[i].ToString();
+				dr[0]=GetUserRealName(userID)+"/"+userID;
 
 				foreach(DataRow dr2 in rsDB.Tables[0].Rows)
 				{
-					if(dr2["doUserID"].ToString() == dataRow)
+					if(dr2["doUserID"].ToString() == userID)
 					{
 						if(dr2["itemClassID"].ToString()=="001")
 						{
 							dr[1]="√";
-							bf2++;
+							breakfastTotal++;
 						}
 						else if(dr2["itemClassID"].ToString()=="002")
 						{
 							dr[2]="√";
-							bf3++;
+							lunchTotal++;
 						}
 						else if(dr2["itemClassID"].ToString()=="003")
 						{
 							dr[3]="√";
-							bf4++;
+							dinnerTotal++;
 						}
 					}
 				}
@@ -108,9 +108,9 @@ namespace QUATEVIO
 
 			DataRow dr1 = dt.NewRow();
 			dr1[0]="合计";
-			dr1[1]=bf2.ToString();
-			dr1[2]=bf3.ToString();
-			dr1[3]=bf4.ToString();
+			dr1[1]=breakfastTotal.ToString();
+			dr1[2]=lunchTotal.ToString();
+			dr1[3]=dinnerTotal.ToString();
 			dt.Rows.Add(dr1);
 
 			return dt;
@@ -163,42 +163,42 @@ namespace QUATEVIO
 			DateTime startdt = Convert.ToDateTime(startDate);
 			DateTime enddt = Convert.ToDateTime(endDate);
 
-			int c2n = 0;
-			int c3n = 0;
-			int c4n = 0;
-			for(DateTime dt2 = startdt;dt2 <= enddt; dt2 = dt2.AddDays(1))
+			int breakfastTotal = 0;
+			int lunchTotal = 0;
+			int dinnerTotal = 0;
+			for(DateTime day = startdt;day <= enddt; day = day.AddDays(1))
 			{
 				DataRow dr = dt.NewRow();
-				string v5Text = dt2.Year.ToString()+"-"+dt2.Month.ToString()+"-"+dt2.Day.ToString();
+				string dayText = day.Year.ToString()+"-"+day.Month.ToString()+"-"+day.Day.ToString();
 
-				DateTime dtDB1 = Convert.ToDateTime(v5Text+" 0:00:00");
-				DateTime dtDB2 = Convert.ToDateTime(v5Text+" 23:59:59");
+				DateTime dayStart = Convert.ToDateTime(dayText+" 0:00:00");
+				DateTime dayEnd = Convert.ToDateTime(dayText+" 23:59:59");
 
 				for(int bi = 0;bi<ds.Tables[0].Rows.Count;bi++)
 				{
 					DateTime dtTem = Convert.ToDateTime(ds.Tables[0].Rows[bi]["doDateTime"].ToString());
-					if(dtTem>dtDB1 && dtTem<dtDB2)
+					if(dtTem>dayStart && dtTem<dayEnd)
 					{
 						if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="001")
 						{
 							dr["早餐"]="√";
-							c2n++;
+							breakfastTotal++;
 						}
 						else if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="002")
 						{
 							dr["午餐"]="√";
-							c3n++;
+							lunchTotal++;
 						}
 						else if(ds.Tables[0].Rows[bi]["itemClassID"].ToString()=="003")
 						{
 							dr["晚餐"]="√";
-							c4n++;
+							dinnerTotal++;
 						}
 						dr["确认时间"]=ds.Tables[0].Rows[bi]["doDateTime"].ToString();
 					}
 				}
 				
-				dr["日期"]=v5Text;
+				dr["日期"]=dayText;
 				dr["姓名/内网用户名"]=userID+"("+username+")";
 				
 				dt.Rows.Add(dr);
@@ -207,9 +207,9 @@ namespace QUATEVIO
 			DataRow dr2 = dt.NewRow();
 			dr2["日期"]="合计";
 			dr2["姓名/内网用户名"]="";
-			dr2["早餐"]=c2n.ToString();
-			dr2["午餐"]=c3n.ToString();
-			dr2["晚餐"]=c4n.ToString();
+			dr2["早餐"]=breakfastTotal.ToString();
+			dr2["午餐"]=lunchTotal.ToString();
+			dr2["晚餐"]=dinnerTotal.ToString();
 			dr2["确认时间"]="";
 			dt.Rows.Add(dr2);
 
@@ -239,9 +239,9 @@ namespace QUATEVIO
 
 			int endDay = DateTime.DaysInMonth(date.Year, date.Month);
 
-			int b1 = 0;
-			int b2 = 0;
-			int b3 = 0;
+			int breakfastTotal = 0;
+			int lunchTotal = 0;
+			int dinnerTotal = 0;
 			for(int i = 1;i<=endDay;i++)
 			{
 				DataRow dr = dt.NewRow();
@@ -258,9 +258,9 @@ namespace QUATEVIO
 					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
 				DataSet ds = new DataSet();
 				da.Fill(ds,"NCS");
-				int bf1 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
-				b1 = b1+bf1;
-				dr["早 餐 "]=bf1;
+				int breakfasts = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				breakfastTotal = breakfastTotal+breakfasts;
+				dr["早 餐 "]=breakfasts;
 
 				sql = "select count(*) as NC from ESST_MAS_Results where itemClassID = '002' and  doDateTime >= '"+itemDate+" 0:00:00' and doDateTime <= '"+itemDate+" 23:59:59'";
 				if(userID!=null)
@@ -270,9 +270,9 @@ namespace QUATEVIO
 					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
 				ds = new DataSet();
 				da.Fill(ds,"NCS");
-				int bf2 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
-				b2 = b2+bf2;
-				dr["午 餐 "]=bf2;
+				int lunches = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				lunchTotal = lunchTotal+lunches;
+				dr["午 餐 "]=lunches;
 
 				sql = "select count(*) as NC from ESST_MAS_Results where itemClassID = '003' and  doDateTime >= '"+itemDate+" 0:00:00' and doDateTime <= '"+itemDate+" 23:59:59'";
 				if(userID!=null)
@@ -282,9 +282,9 @@ namespace QUATEVIO
 					da.SelectCommand.Parameters.AddWithValue("@userID",userID);
 				ds = new DataSet();
 				da.Fill(ds,"NCS");
-				int bf3 = int.Parse(ds.Tables[0].Rows[0][0].ToString());
-				b3 = b3+bf3;
-				dr["晚 餐 "]=bf3;
+				int dinners = int.Parse(ds.Tables[0].Rows[0][0].ToString());
+				dinnerTotal = dinnerTotal+dinners;
+				dr["晚 餐 "]=dinners;
 
 				dt.Rows.Add(dr);
 
@@ -292,9 +292,9 @@ namespace QUATEVIO
 
 			DataRow dr2 = dt.NewRow();
 			dr2["日期"]="合计";
-			dr2["晚 餐 "]=b3;
-			dr2["早 餐 "]=b1;
-			dr2["午 餐 "]=b2;
+			dr2["晚 餐 "]=dinnerTotal;
+			dr2["早 餐 "]=breakfastTotal;
+			dr2["午 餐 "]=lunchTotal;
 			dt.Rows.Add(dr2);
 
 			DataSet results = new DataSet();
@@ -314,7 +314,7 @@ namespace QUATEVIO
 
 		public static string SaveSelected(string alertDate,string itemClassID,string doUserID,string doDateTime,string doIP)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -328,21 +328,21 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string SaveSelected_(string itemClassID,string doUserID,string doDateTime)
 		{
-			string tag = "OK";
-			string tag2 = DeleteSelected_(itemClassID,doUserID,doDateTime);
-			if(tag2!="OK")
-				throw new Exception(tag2);
+			string result = "OK";
+			string deleteResult = DeleteSelected_(itemClassID,doUserID,doDateTime);
+			if(deleteResult!="OK")
+				throw new Exception(deleteResult);
 			Public.conn.Open();
 			try
 			{
@@ -355,18 +355,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string DeleteSelected_(string itemClassID,string doUserID,string doDateTime)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -380,18 +380,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = "保存错误："+eee.Message.ToString();
+				result = "保存错误："+eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string DeleteSelected(string alertDate,string itemClassID,string doUserID,string doDateTime,string doIP)
 		{
-			string tag = "OK";
+			string result = "OK";
 
 			try
 			{
@@ -400,8 +400,8 @@ namespace QUATEVIO
 			sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
 			sc.ExecuteNonQuery();
 
-			string v5Text = GetServerTime().Date.AddDays(1).ToString();
-			sc = new SqlCommand("delete from ESST_MAS_Results where doUserID=@doUserID and doDateTime >= '"+v5Text+"' and doDateTime <= '"+v5Text.Replace(" 0:00:00","")+" 23:59:59' and itemClassID='001'",Public.conn);
+			string nextDayText = GetServerTime().Date.AddDays(1).ToString();
+			sc = new SqlCommand("delete from ESST_MAS_Results where doUserID=@doUserID and doDateTime >= '"+nextDayText+"' and doDateTime <= '"+nextDayText.Replace(" 0:00:00","")+" 23:59:59' and itemClassID='001'",Public.conn);
 			sc.Parameters.AddWithValue("@doUserID",doUserID ?? "");
 			sc.ExecuteNonQuery();
 
@@ -410,9 +410,9 @@ namespace QUATEVIO
 			catch(Exception eee)
 			{
 				Public.conn.Close();
-				tag = eee.Message.ToString();
+				result = eee.Message;
 			}
-			return tag;
+			return result;
 		}
 
 		public static DataSet Results(string startDate,string endDate,string itemClassID,string userID,string ipAddress)
@@ -423,12 +423,11 @@ namespace QUATEVIO
 
 		public static bool UserIsRight(string userName,string pwd)
 		{
-			bool tag = true;
+			bool isRight = true;
 
-			string dbinfo = Public.usersDbInfo;
-			string[] info = dbinfo.Split((@"|").ToCharArray());
+			string[] info = Public.usersDbInfo.Split((@"|").ToCharArray());
 
-			SqlConnection conn = new SqlConnection(info[0].ToString());
+			SqlConnection conn = new SqlConnection(info[0]);
 			SqlDataAdapter da = new SqlDataAdapter("select * from account where email=@userName and password=@pwd",conn);
 			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
 			da.SelectCommand.Parameters.AddWithValue("@pwd",pwd ?? "");
@@ -439,10 +438,10 @@ namespace QUATEVIO
 			{
 			}
 			else
-				tag = false;
+				isRight = false;
 			conn.Close();
 			ds=null;
-			return tag;
+			return isRight;
 		}
 
 		public static string SaveUserIP(string userName,string userIP)
@@ -470,7 +469,7 @@ namespace QUATEVIO
 			catch(Exception eee)
 			{
 				Public.conn.Close();
-				return eee.Message.ToString();
+				return eee.Message;
 			}
 		}
 
@@ -499,10 +498,9 @@ namespace QUATEVIO
 		public static string GetUserRealName(string userName)
 		{
 			string realname = "";
-			string dbinfo = Public.usersDbInfo;
-			string[] info = dbinfo.Split((@"|").ToCharArray());
+			string[] info = Public.usersDbInfo.Split((@"|").ToCharArray());
 
-			SqlConnection conn = new SqlConnection(info[0].ToString());
+			SqlConnection conn = new SqlConnection(info[0]);
 			SqlDataAdapter da = new SqlDataAdapter("select * from account where email=@userName",conn);
 			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
 			DataSet ds = new DataSet();
@@ -518,11 +516,10 @@ namespace QUATEVIO
 
 		public static DataSet GetAllUsers()
 		{
-			string dbinfo = Public.usersDbInfo;
-			string[] info = dbinfo.Split((@"|").ToCharArray());
-			SqlConnection conn = new SqlConnection(info[0].ToString());
+			string[] info = Public.usersDbInfo.Split((@"|").ToCharArray());
+			SqlConnection conn = new SqlConnection(info[0]);
 			conn.Open();
-			SqlDataAdapter da = new SqlDataAdapter(info[4].ToString(),conn);
+			SqlDataAdapter da = new SqlDataAdapter(info[4],conn);
 			DataSet ds = new DataSet();
 			try
 			{
@@ -572,7 +569,7 @@ namespace QUATEVIO
 
 		public static string UpdateAlertTime(string startTime,string endTime,string isMod)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -584,21 +581,21 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static DataTable GetTodaySelected(string userID)
 		{
-			string v5Text = GetServerTime().Date.ToString().Replace(" 0:00:00","");
-			string v6Text = GetServerTime().Date.AddDays(1).ToString().Replace(" 0:00:00","");
+			string dayText = GetServerTime().Date.ToString().Replace(" 0:00:00","");
+			string nextDayText = GetServerTime().Date.AddDays(1).ToString().Replace(" 0:00:00","");
 
-			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+v5Text+" 0:00:00' and doDateTime <= '"+v5Text+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+v6Text+" 0:00:00' and doDateTime <= '"+v6Text+" 23:59:59')";
+			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+dayText+" 0:00:00' and doDateTime <= '"+dayText+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+nextDayText+" 0:00:00' and doDateTime <= '"+nextDayText+" 23:59:59')";
 			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
 			da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
 			DataSet ds = new DataSet();
@@ -608,10 +605,10 @@ namespace QUATEVIO
 
 		public static DataTable GetDaySelected(string userID,DateTime date)
 		{
-			string v5Text = date.Date.ToString().Replace(" 0:00:00","");
-			string v6Text = date.Date.AddDays(1).ToString().Replace(" 0:00:00","");
+			string dayText = date.Date.ToString().Replace(" 0:00:00","");
+			string nextDayText = date.Date.AddDays(1).ToString().Replace(" 0:00:00","");
 
-			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+v5Text+" 0:00:00' and doDateTime <= '"+v5Text+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+v6Text+" 0:00:00' and doDateTime <= '"+v6Text+" 23:59:59')";
+			string sql = "select * from ESST_MAS_Results where ((itemClassID = '002' or itemClassID = '003') and doUserID = @userID and (doDateTime >= '"+dayText+" 0:00:00' and doDateTime <= '"+dayText+" 23:59:59')) or (itemClassID = '001') and doUserID = @userID and (doDateTime >= '"+nextDayText+" 0:00:00' and doDateTime <= '"+nextDayText+" 23:59:59')";
 			SqlDataAdapter da = new SqlDataAdapter(sql,Public.conn);
 			da.SelectCommand.Parameters.AddWithValue("@userID",userID ?? "");
 			DataSet ds = new DataSet();
@@ -630,21 +627,20 @@ namespace QUATEVIO
 
 		public static string CheckUsersDBConn()
 		{
-			string tag = "OK";
+			string result = "OK";
 			try
 			{
-				string dbinfo = Public.usersDbInfo;
-				string[] info = dbinfo.Split((@"|").ToCharArray());
+				string[] info = Public.usersDbInfo.Split((@"|").ToCharArray());
 
-				SqlConnection conn = new SqlConnection(info[0].ToString());
+				SqlConnection conn = new SqlConnection(info[0]);
 				conn.Open();
 				conn.Close();
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message;
 			}
-			return tag;
+			return result;
 		}
 
 		public static DataSet UsersIPs(string userID,string userIP)
@@ -666,7 +662,7 @@ namespace QUATEVIO
 
 		public static string DelUserIp(string autoID)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -676,18 +672,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string UpdateUserAdmin(string autoID,string isAdmin)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -698,13 +694,13 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static bool CheckUserIsAdmin(string userID)
@@ -740,14 +736,14 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				throw new Exception("无法获取管理员权限代码，操作不能继续！\n\n系统异常信息为："+eee.Message.ToString());
+				throw new Exception("无法获取管理员权限代码，操作不能继续！\n\n系统异常信息为："+eee.Message);
 			}
 			return ruleCode;
 		}
 
 		public static string UpdateAdminRuleCode(string userName,string rcs)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -762,18 +758,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string DeleteAdminRuleCode(string userName)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -783,18 +779,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string SaveEditLog(string doDate,string results,string userName,string doUserName)
 		{
-			string tag = "OK";
+			string result = "OK";
 			Public.conn.Open();
 			try
 			{
@@ -809,18 +805,18 @@ namespace QUATEVIO
 			}
 			catch(Exception eee)
 			{
-				tag = eee.Message.ToString();
+				result = eee.Message;
 			}
 			finally
 			{
 				Public.conn.Close();
 			}
-			return tag;
+			return result;
 		}
 
 		public static string[] GetLastEditLog(string userName,string doDate)
 		{
-			string[] tag = null;
+			string[] result = null;
 
 			SqlDataAdapter da = new SqlDataAdapter("select top 1 * from ESST_MAS_EditLog where userName = @userName and doDate > = @dayStart and doDate <= @dayEnd order by doDate desc",Public.conn);
 			da.SelectCommand.Parameters.AddWithValue("@userName",userName ?? "");
@@ -830,11 +826,11 @@ namespace QUATEVIO
 			da.Fill(ds,"el");
 			if(ds.Tables[0].Rows.Count==1)
 			{
-				tag = new string[2];
-				tag[0]=ds.Tables[0].Rows[0]["doUserName"].ToString()+"("+ds.Tables[0].Rows[0]["doRealName"].ToString()+")";
+				result = new string[2];
+				result[0]=ds.Tables[0].Rows[0]["doUserName"].ToString()+"("+ds.Tables[0].Rows[0]["doRealName"].ToString()+")";
 
 			}
-			return tag;
+			return result;
 		}
 	}
 }
