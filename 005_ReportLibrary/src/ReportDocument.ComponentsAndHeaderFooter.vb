@@ -259,8 +259,8 @@ Partial Public Class ReportDocument
         '2007-11-15:真实结果集
         Dim strFieldValue As String
         ' Each flag is cleared before its setup runs, so setup happens once per change.
-        ' Mended as OnBeginPrint does it: a new table is also laid out again, and a layout run
-        ' again starts from the detail rows, where it added its total rows a second time.
+        ' As in OnBeginPrint, a new table is also laid out again, and a layout run again starts
+        ' from the detail and statistics rows only, so its total rows are not added twice.
         If IsTableChange = True Then
             IsTableChange = False
             IsPaperChange = True

@@ -376,8 +376,8 @@ Partial Public Class ReportDocument
                 End If
                 intRowHeight += Me.mRowHeightGrid
                 '打印表格行列  
-                ' Mended: the bound was GridPrintRows - 4, which left the last two rows of each
-                ' page's block (and the 总计 row moved there) undrawn.
+                ' The loop covers the page's whole block, so its last rows (where the 总计 row is
+                ' moved) are drawn too.
                 For iGridRow = 0 To Me.GridPrintRows - 2
                     ' Each page owns a block of GridPrintRows - 1 table rows. Example:
                     ' GridPrintRows 20 puts page 2 (zero-based) at row 38.

@@ -160,8 +160,8 @@ Partial Public Class ReportDocument
             Do While True
                 index0 = mGridSelectStyle.IndexOf("NewFieldCode=", index0)
                 If index0 >= 0 Then
-                    ' Mended: the count 1 was missing, so KhSubstr returned the "next" item of its
-                    ' process-wide counter instead of the first.
+                    ' The count 1 asks KhSubstr for the first item. Without a count it would return
+                    ' the "next" item of its process-wide counter.
                     KhSubstr(mGridSelectStyle.Substring(index0), ",", mStr01, 1)
                     mStr01 = mStr01.Substring(Len("NewFieldCode="))
                     ' A computed column is created only when it is also in the print field list.
@@ -487,7 +487,7 @@ Partial Public Class ReportDocument
                                         strNewCol = mStr01
                                     Else
                                         intPos = strAll.IndexOf("," & mStr01 & "=")
-                                        ' Mended: the count 1 was missing (see the NewFieldCode step).
+                                        ' The count 1 asks for the first item, as in the NewFieldCode step.
                                         KhSubstr(strAll.Substring(intPos + Len(mStr01) + 2), ",", strNewCol, 1)
                                     End If
 

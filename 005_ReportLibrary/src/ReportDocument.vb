@@ -724,8 +724,8 @@ Partial Public Class ReportDocument
                 Dim tstr1 As String = PDPropertys
                 PutPDPropertys("GridIsPageTotal", Value.ToString, tstr1)
                 PDPropertys = tstr1
-                ' Mended: raised IsPaperChange only, though the table phase reads it (the grand
-                ' total level), so turning it on after a layout dropped the last subtotal row.
+                ' The table phase reads this switch (the grand total level), so it raises
+                ' IsTableChange rather than IsPaperChange.
                 IsTableChange = True
             End If
         End Set
