@@ -97,7 +97,7 @@ Partial Public Class ReportDocument
 
       ' IIf evaluates both branches, so PageNameA must hold one to ten names even when PageName
       ' is empty.
-      pdlg.Text = _ReportName & "--" & "打" & "印" & "预" & "览" & "分" & "为" & " " & PageNumberTotal & " " & "页" & ", " & IIf(PageNumberPagination = 1, "", "每页有 " & PageNumberPagination & " " & "分" & "页" & ",") & IIf(Len(PageName) = 0, "", "输出一式 " & "一二三四五六七八九十".Substring(PageNameA.Length - 1, 1) & " " & "份" & ",") & "总共需要" & PaperName & IIf(DefaultPageSettings.Landscape, "横向", "纵向") & "打印纸 " & PaperNumberTotal * PageNameA.Length & " 张,运算时间" & NoteTickCount("") & IIf(Len(GridPrintWhere) = 0, ", 无过滤条件", ",有过滤条件: " & GridPrintWhere)
+      pdlg.Text = _ReportName & "--" & "打" & "印" & "预" & "览" & "分" & "为" & " " & PageNumberTotal & " " & "页" & ", " & IIf(PageNumberPagination = 1, "", "每页有 " & PageNumberPagination & " " & "分" & "页" & ",") & IIf(Len(PageName) = 0, "", "输出一式 " & cstrChineseNumberName.Substring(PageNameA.Length - 1, 1) & " " & "份" & ",") & "总共需要" & PaperName & IIf(DefaultPageSettings.Landscape, "横向", "纵向") & "打印纸 " & PaperNumberTotal * PageNameA.Length & " 张,运算时间" & NoteTickCount("") & IIf(Len(GridPrintWhere) = 0, ", 无过滤条件", ",有过滤条件: " & GridPrintWhere)
 
       '打印范围'
       Select Case PrinterSettings.PrintRange

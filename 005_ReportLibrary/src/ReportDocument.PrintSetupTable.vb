@@ -98,7 +98,7 @@ Partial Public Class ReportDocument
                 For iCol = 0 To .Columns.Count - 1
                     ' Byte[] columns are skipped: they never become selectable and get no decimal
                     ' setting.
-                    If ",Byte[],".IndexOf("," & .Columns(iCol).DataType.Name & ",") < 0 Then
+                    If ("," & cstrDataTypeNameNoPrint & ",").IndexOf("," & .Columns(iCol).DataType.Name & ",") < 0 Then
                         If .Rows.Count > 0 Then
                             ' A column is dropped only when null removal is requested and
                             ' TableColIsNull reports it empty. With no rows, every column is kept.
@@ -129,9 +129,9 @@ Partial Public Class ReportDocument
                                 ' Decimal columns take the digit count after the point in the
                                 ' first value that has one, e.g. "12.50" gives 5 - 2 - 1 = 2.
                                 ' Other types, Double included, get no FieldDec.
-                                If ",Int16,Int32,Int64,Single,Decimal,".IndexOf("," & .Columns(iCol).DataType.Name & ",") >= 0 Then
+                                If ("," & cstrDataTypeNameNumber & ",").IndexOf("," & .Columns(iCol).DataType.Name & ",") >= 0 Then
                                     iDec = 0
-                                    If ",Int16,Int32,Int64,".IndexOf("," & .Columns(iCol).DataType.Name & ",") < 0 Then
+                                    If ("," & cstrDataTypeNameInteger & ",").IndexOf("," & .Columns(iCol).DataType.Name & ",") < 0 Then
 
                                         For iRow = 0 To .Rows.Count - 1
                                             mStr = .Rows(iRow).Item(iCol).ToString
@@ -589,7 +589,7 @@ Partial Public Class ReportDocument
                     With mPageTable
                         For iCol = 0 To GridPrintFieldA.Length - 1
                             '查找名称列的列名,主要是对单位名称的查找,方便汇总时标识
-                            If ",String,".IndexOf("," & .Columns(GridPrintFieldA(iCol)).DataType.Name & ",") >= 0 Then
+                            If ("," & cstrDataTypeNameString & ",").IndexOf("," & .Columns(GridPrintFieldA(iCol)).DataType.Name & ",") >= 0 Then
                                 GridTotalFieldName = .Columns(GridPrintFieldA(iCol)).ColumnName
                                 Exit For
                             End If

@@ -485,7 +485,7 @@ Partial Public Class ReportDocument
                     ColumnAlign(K) = GetSelectStyle(ColumnName(K) & ".Align", selectStyle, "") '获取对齐方式
                     If Len(ColumnAlign(K)) = 0 Then  'select style里面没有,默认为右对齐
                         '数字
-                        If ",Int16,Int32,Int64,Single,Decimal,".IndexOf("," & ColumnDataType(K) & ",") >= 0 Then
+                        If ("," & cstrDataTypeNameNumber & ",").IndexOf("," & ColumnDataType(K) & ",") >= 0 Then
                             ColumnAlign(K) = "右对齐"
                         Else
                             ColumnAlign(K) = "左对齐"
