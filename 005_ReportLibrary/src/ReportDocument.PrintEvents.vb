@@ -56,11 +56,11 @@ Partial Public Class ReportDocument
         SetPaperName(DefaultPageSettings.PaperSize.PaperName, DefaultPageSettings.PaperSize.Width * 254, DefaultPageSettings.PaperSize.Height * 254)
       End If
 
-      ' isChangeQue puts the 30-unit reserve for the extra footer line onto the bottom margin
-      ' only once, before the layout below reads the margins.
-      If PageFooterString Is Nothing = False AndAlso isChangeQue = False Then
+      ' IsFooterStringMarginAdded puts the 30-unit reserve for the extra footer line onto the
+      ' bottom margin only once, before the layout below reads the margins.
+      If PageFooterString Is Nothing = False AndAlso IsFooterStringMarginAdded = False Then
         DefaultPageSettings.Margins.Bottom = DefaultPageSettings.Margins.Bottom + 30
-        isChangeQue = True
+        IsFooterStringMarginAdded = True
       End If
       If IsTableChange Then
         IsTableChange = False

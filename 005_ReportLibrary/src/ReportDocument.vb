@@ -11,7 +11,7 @@ Partial Public Class ReportDocument
 
 #End Region
 
-    Private isChangeQue As Boolean = False
+    Private IsFooterStringMarginAdded As Boolean = False
     ''' <summary>
     ''' Created with the instance, before the constructor body runs, so the dialog already exists
     ''' when the toolbar buttons are added.
