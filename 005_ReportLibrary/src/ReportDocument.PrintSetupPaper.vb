@@ -31,7 +31,7 @@ Partial Public Class ReportDocument
         Dim g As Graphics = pdlg.CreateGraphics()
         ' Upper limit for a column when shrinking: the width of GridMaxColCharNumber characters,
         ' or 1000 when that setting is zero or less.
-        Dim intMaxHeigth As Integer = KHStringPrintWidth(g, FontGrid, Space(IIf(GridMaxColCharNumber <= 0, 1000, GridMaxColCharNumber) - 1) & "A")
+        Dim intMaxColWidth As Integer = KHStringPrintWidth(g, FontGrid, Space(IIf(GridMaxColCharNumber <= 0, 1000, GridMaxColCharNumber) - 1) & "A")
         Dim intStringWidth As Integer
         Dim intCharWidth As Integer
         Dim intOneCharWidth As Integer = KHStringPrintWidth(g, FontGrid, "A")
@@ -302,7 +302,7 @@ Partial Public Class ReportDocument
                     mPaperCols = mPaperCols + 1
                 Else
                     ' Shrinks each column to its optimization width (or its header width when that
-                    ' is larger), and to intMaxHeigth when the header is narrower than that.
+                    ' is larger), and to intMaxColWidth when the header is narrower than that.
                     If intStringWidth > LabelPrintWidth Then
                         intTotal = intStringWidth
                         For intRowCount = 0 To GridPrintFieldA.Length - 1
@@ -312,8 +312,8 @@ Partial Public Class ReportDocument
                             Else
                                 GridColumnPrintWidth(intRowCount) = Math.Min(GridColumnPrintWidth(intRowCount), GridColumnHeaderWidth(intRowCount))
                             End If
-                            If GridColumnHeaderWidth(intRowCount) < intMaxHeigth Then
-                                GridColumnPrintWidth(intRowCount) = Math.Min(GridColumnPrintWidth(intRowCount), intMaxHeigth)
+                            If GridColumnHeaderWidth(intRowCount) < intMaxColWidth Then
+                                GridColumnPrintWidth(intRowCount) = Math.Min(GridColumnPrintWidth(intRowCount), intMaxColWidth)
                             End If
                             intStringWidth = intStringWidth + GridColumnPrintWidth(intRowCount)
                         Next intRowCount
@@ -375,12 +375,12 @@ Partial Public Class ReportDocument
                                     End If
                                 Next intRowCount
                                 ' Nothing is left to shrink, so natural widths capped at
-                                ' intMaxHeigth are used. The row may then span several page
+                                ' intMaxColWidth are used. The row may then span several page
                                 ' slices.
                                 If intLine = -1 Then
                                     For intRowCount = 0 To GridPrintFieldA.Length - 1 _
                                                 Step 1
-                                        GridColumnPrintWidth(intRowCount) = Math.Min(Math.Max(GridColumnHeaderWidth(intRowCount), GridColumnContentWidth(intRowCount)), intMaxHeigth)
+                                        GridColumnPrintWidth(intRowCount) = Math.Min(Math.Max(GridColumnHeaderWidth(intRowCount), GridColumnContentWidth(intRowCount)), intMaxColWidth)
                                     Next intRowCount
                                     Exit Do
                                 Else
@@ -390,7 +390,7 @@ Partial Public Class ReportDocument
                                 For intRowCount = 0 To GridPrintFieldA.Length - 1 _
                                             Step 1
                                     GridColumnPrintWidth(intRowCount) = _
-                                                Math.Min(Math.Max(GridColumnHeaderWidth(intRowCount), GridColumnContentWidth(intRowCount)), intMaxHeigth)
+                                                Math.Min(Math.Max(GridColumnHeaderWidth(intRowCount), GridColumnContentWidth(intRowCount)), intMaxColWidth)
                                 Next intRowCount
                                 Exit Do
                             End If
@@ -530,14 +530,14 @@ Partial Public Class ReportDocument
             mPageTable = KHTableCopy(mPageTable, Nothing, Nothing, "B排序项目,C合计性质", Nothing, Nothing)
 
             pdlg.Text = KhShowDebugString(_ReportName & "--" & "打" & "印" & "预" & "览", _ReportName & "--" & "打" & "印" & "预" & "览" & ":13> " & "正" & "在" & "将" & "宽" & "列" & "折" & "行" & "处" & "理" & "......")
-            Dim danger_NextRow() As Integer
+            Dim intFoldRowA() As Integer
             ' Holds table indexes of continuation rows for the current source row, from index 1
             ' up. One cell can wrap onto at most 10000 extra lines.
-            ReDim danger_NextRow(10000)
+            ReDim intFoldRowA(10000)
 
-            Dim g_gridFont As Font = FontGrid
-            Dim danger_IsFillblank As Boolean = GridIsFillblank
-            Dim danger_IsSumTotal As Object = GridIsSumTotal
+            Dim fontGridCell As Font = FontGrid
+            Dim bGridIsFillblank As Boolean = GridIsFillblank
+            Dim bGridIsSumTotal As Object = GridIsSumTotal
 
             blnIsFold = False
             With mPageTable
@@ -556,13 +556,13 @@ Partial Public Class ReportDocument
 
                                 strb = .Rows(intRowCount)(GridPrintFieldA(intColCount)).ToString
 
-                                If KHStringPrintWidth(g, g_gridFont, strb) _
+                                If KHStringPrintWidth(g, fontGridCell, strb) _
                                                 > GridColumnPrintWidth(intColCount) Then ' 表示需要折行
                                     i = 0
                                     Do While Len(strb) > 0
                                         ' 计算字符占据的宽度
-                                        intCount = Len(KHStringPrintWidth(g, g_gridFont, strb, GridColumnPrintWidth(intColCount)))
-                                        intStringWidth = KHStringPrintWidth(g, g_gridFont, strb.Substring(0, intCount))
+                                        intCount = Len(KHStringPrintWidth(g, fontGridCell, strb, GridColumnPrintWidth(intColCount)))
+                                        intStringWidth = KHStringPrintWidth(g, fontGridCell, strb.Substring(0, intCount))
                                         If i > 0 Then
                                             ' 加栏位记录到mPageTable中
                                             If i > intPageNumberRow Then
@@ -582,10 +582,10 @@ Partial Public Class ReportDocument
                                                 .Rows.Add(dr)
 
                                                 intPageNumberRow = intPageNumberRow + 1
-                                                danger_NextRow(intPageNumberRow) = .Rows.Count - 1
+                                                intFoldRowA(intPageNumberRow) = .Rows.Count - 1
                                                 blnIsFold = True
                                             End If
-                                            .Rows(danger_NextRow(i)).Item(GridPrintFieldA(intColCount)) = strb.Substring(0, intCount)
+                                            .Rows(intFoldRowA(i)).Item(GridPrintFieldA(intColCount)) = strb.Substring(0, intCount)
                                         End If
                                         i = i + 1
                                         strb = strb.Substring(intCount)
@@ -635,7 +635,7 @@ Partial Public Class ReportDocument
                             ' For a Boolean, Nothing is False, so this tests that fill-blank is
                             ' on. The 9000000 row part sorts the "Y" total row after the page's
                             ' blank padding rows.
-                            If .Rows(intRowCount).Item("C合计性质").ToString.StartsWith("Y") AndAlso danger_IsFillblank <> Nothing Then
+                            If .Rows(intRowCount).Item("C合计性质").ToString.StartsWith("Y") AndAlso bGridIsFillblank <> Nothing Then
                                 .Rows(intRowCount).Item("B排序项目") = CStr(100000 + PageNumberTotal) & "/" & CStr(9000000 + intCharWidth) ' 将第二个数值设为大于999999
                             Else
                                 .Rows(intRowCount).Item("B排序项目") = CStr(100000 + PageNumberTotal) & "/" & CStr(1000000 + intCharWidth)
@@ -654,7 +654,7 @@ Partial Public Class ReportDocument
                             intStringWidth = GridPrintRows - 1
                             If blnFinishSumTotalField AndAlso intPageNumberRow > 0 Then
                                 If PageNumberTotal = 1 Then
-                                    If Not danger_IsSumTotal OrElse intRowCount < intLine Then
+                                    If Not bGridIsSumTotal OrElse intRowCount < intLine Then
                                         intStringWidth = intStringWidth - 1
                                     End If
                                 Else
@@ -675,7 +675,7 @@ Partial Public Class ReportDocument
                             If Len(GridTotalFieldName) > 0 Then
                                 dr(GridTotalFieldName) = "页计"
                             End If
-                            dr("B排序项目") = CStr(100000 + PageNumberTotal) & "/" & CStr(1000000 + 1 + (IIf(danger_IsSumTotal, intCharWidth, intCharWidth + 1)))
+                            dr("B排序项目") = CStr(100000 + PageNumberTotal) & "/" & CStr(1000000 + 1 + (IIf(bGridIsSumTotal, intCharWidth, intCharWidth + 1)))
                             dr("C合计性质") = "X页计项"
                             For i = 0 To intTotal
                                 dr(GridTotalFieldA(i)) = GridTotalFieldNumberA(i)
