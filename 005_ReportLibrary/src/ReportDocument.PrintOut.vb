@@ -64,10 +64,10 @@ Partial Public Class ReportDocument
         Dim intRowTop As Integer = 0    '标尾行上位置
         Dim intRowWidth As Integer = 0
 
-        Dim iManualRows As Integer
+        Dim iGroupBeginGridColumn As Integer
         Dim intColCurrent As Integer = 0
         Dim intImageWidth As Integer = 0    '分页标头左边图片占用的宽度
-        Dim intRowCurrent As Integer = 0
+        Dim intGridColumn As Integer = 0
         Dim intGridRow As Integer = 0
         Dim iGridRow As Integer = 0
 
@@ -85,11 +85,11 @@ Partial Public Class ReportDocument
 
         Dim iBegainGridColumnTemp As Integer = 0  '分行组开始列
         Dim iEndtGridColumnTemp As Integer = 0    '分行组结束列
-        Dim iBegainRowTemp As Integer = 0         '分行组开始行
+        Dim iGridRowsPrinted As Integer = 0       '本栏输出的表格行数
 
         '分页表格行前列
         Dim iGridRowPageLeftStart As Integer = 0
-        Dim iDirect As Boolean = False
+        Dim bHasMorePages As Boolean = False
 
         fontSubTitle = New System.Drawing.Font(Me.FontGrid.Name, Me.FontGrid.Size, FontStyle.Bold, Me.FontGrid.Unit)        '副标题字体
         ' The local fontTitle is used for the capital-figures line; page titles use
@@ -311,10 +311,10 @@ Partial Public Class ReportDocument
                             ' columns.
                             For iTemp = intTemp To 0 Step -1
                                 If GridPrintFieldGroupA(iTemp) <> GridPrintFieldGroupA(intTemp) Then
-                                    iManualRows = iTemp + 1
+                                    iGroupBeginGridColumn = iTemp + 1
                                     Exit For
                                 Else
-                                    iManualRows = iTemp
+                                    iGroupBeginGridColumn = iTemp
                                 End If
                             Next
                             For iTemp = intTemp To Me.GridPrintFieldA.Length - 1
@@ -325,7 +325,7 @@ Partial Public Class ReportDocument
                                     iGroupEndGridColumn = iTemp
                                 End If
                             Next
-                            iBegainGridColumnTemp = Math.Max(Me.GridColCurrent, iManualRows)
+                            iBegainGridColumnTemp = Math.Max(Me.GridColCurrent, iGroupBeginGridColumn)
                             iEndtGridColumnTemp = Math.Min(intColCurrent, iGroupEndGridColumn)
 
                             iLabelPrintWidthGroupBegain = 0
@@ -342,7 +342,7 @@ Partial Public Class ReportDocument
                             ' The caption is drawn only when the group starts inside this
                             ' slice. A group carried over from the previous slice gets its box
                             ' but no caption.
-                            If iManualRows >= Me.GridColCurrent Then
+                            If iGroupBeginGridColumn >= Me.GridColCurrent Then
                                 rectfText = New RectangleF(iLabelPrintWidthGroupBegain + intLeft, intRowHeight + CType((Me.mRowHeightGrid - Me.mFontHeightGrid) / 2, Integer), rcTextPrint.Width, Me.mFontHeightGrid)
                                 rectfTextPrint = rectfText
                                 g.DrawString(Me.GridPrintFieldGroupA(intTemp).Trim, fontSubTitle, Brushes.Black, rectfTextPrint, strFormatCtl) '标题
@@ -394,12 +394,12 @@ Partial Public Class ReportDocument
                     End If
                     intRowLeft = intLeft
 
-                    For intRowCurrent = Me.GridColCurrent To intColCurrent
-                        rcText = New Rectangle(intRowLeft, intRowHeight, Me.GridColumnPrintWidth(intRowCurrent), Me.mRowHeightGrid)
+                    For intGridColumn = Me.GridColCurrent To intColCurrent
+                        rcText = New Rectangle(intRowLeft, intRowHeight, Me.GridColumnPrintWidth(intGridColumn), Me.mRowHeightGrid)
                         rcTextPrint = rcText
                         g.DrawRectangle(SharpPenGridLine, rcTextPrint)
                         If rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() <> "1统计项" AndAlso rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString().EndsWith("计项") Then
-                            g.DrawLine(SharpPenGridBorderLine, intRowLeft, intRowHeight + Me.mRowHeightGrid, intRowLeft + Me.GridColumnPrintWidth(intRowCurrent), intRowHeight + Me.mRowHeightGrid)
+                            g.DrawLine(SharpPenGridBorderLine, intRowLeft, intRowHeight + Me.mRowHeightGrid, intRowLeft + Me.GridColumnPrintWidth(intGridColumn), intRowHeight + Me.mRowHeightGrid)
                         End If
 
                         rectfText = New RectangleF(intRowLeft, intRowHeight + CType((Me.mRowHeightGrid - Me.mFontHeightGrid) / 2, Integer), rcTextPrint.Width, Me.mFontHeightGrid)
@@ -408,37 +408,37 @@ Partial Public Class ReportDocument
                         ' vertical lines survive, to look joined to the row above. This is
                         ' skipped for the first row on the page so the heading's bottom line
                         ' stays.
-                        If rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "2折行项" AndAlso iGridRow > 0 Then g.DrawLine(SharpPenGridNoLine, CSng(intRowLeft + 0.5), CSng(intRowHeight), CSng(intRowLeft + Me.GridColumnPrintWidth(intRowCurrent) - 0.5), CSng(intRowHeight))
+                        If rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "2折行项" AndAlso iGridRow > 0 Then g.DrawLine(SharpPenGridNoLine, CSng(intRowLeft + 0.5), CSng(intRowHeight), CSng(intRowLeft + Me.GridColumnPrintWidth(intGridColumn) - 0.5), CSng(intRowHeight))
 
                         '设置对齐方式
                         If rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "2折行项" Then
                             strFormatCtl.Alignment = StringAlignment.Near
                         Else
-                            If Me.GridColumnAlign(intRowCurrent) = "居中" Then
+                            If Me.GridColumnAlign(intGridColumn) = "居中" Then
                                 strFormatCtl.Alignment = StringAlignment.Center '设置靠中对齐  
-                            ElseIf Me.GridColumnAlign(intRowCurrent) = "右对齐" Then
+                            ElseIf Me.GridColumnAlign(intGridColumn) = "右对齐" Then
                                 strFormatCtl.Alignment = StringAlignment.Far '设置靠右对齐  
                             Else
                                 strFormatCtl.Alignment = StringAlignment.Near '默认靠左对齐  
                             End If
                         End If
-                        strTemp = GetFieldValue(Me.GridColumnDataType(intRowCurrent), Me.GridColumnDataDec(intRowCurrent), Me.GridColumnIsFormat(intRowCurrent), rsTemp.Rows(Me.GridRowCurrent)(Me.GridPrintFieldA(intRowCurrent)).ToString())
+                        strTemp = GetFieldValue(Me.GridColumnDataType(intGridColumn), Me.GridColumnDataDec(intGridColumn), Me.GridColumnIsFormat(intGridColumn), rsTemp.Rows(Me.GridRowCurrent)(Me.GridPrintFieldA(intGridColumn)).ToString())
                         ' In a no-repeat column a value is printed only when it differs from
                         ' the last value stored for that column. For a 2折行项 row, the value
                         ' compared is taken from the nearest row above of kind 0明细项 or 1统计项,
                         ' so every wrapped line is judged by its record.
-                        If Me.GridColumnIsNoRowLine(intRowCurrent) Then
+                        If Me.GridColumnIsNoRowLine(intGridColumn) Then
                             intGridRow = Me.GridRowCurrent
                             If rsTemp.Rows(intGridRow)("C合计性质").ToString() = "2折行项" Then
                                 Do
-                                    strGridGroupValue = GetFieldValue(Me.GridColumnDataType(intRowCurrent), Me.GridColumnDataDec(intRowCurrent), Me.GridColumnIsFormat(intRowCurrent), rsTemp.Rows(intGridRow)(Me.GridPrintFieldA(intRowCurrent)).ToString())
+                                    strGridGroupValue = GetFieldValue(Me.GridColumnDataType(intGridColumn), Me.GridColumnDataDec(intGridColumn), Me.GridColumnIsFormat(intGridColumn), rsTemp.Rows(intGridRow)(Me.GridPrintFieldA(intGridColumn)).ToString())
                                     If rsTemp.Rows(intGridRow)("C合计性质").ToString() = "0明细项" OrElse rsTemp.Rows(intGridRow)("C合计性质").ToString() = "1统计项" Then Exit Do
                                     intGridRow -= 1
                                 Loop
                             Else
                                 strGridGroupValue = strTemp
                             End If
-                            If strGridGroupValue <> GridColumnIsNoRowLineValue(intRowCurrent) Then
+                            If strGridGroupValue <> GridColumnIsNoRowLineValue(intGridColumn) Then
                                 g.DrawString(strTemp, Me.FontGrid, Brushes.Black, rectfTextPrint, strFormatCtl)
 
                                 If rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "0明细项" OrElse rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "1统计项" OrElse rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "2折行项" Then
@@ -449,16 +449,16 @@ Partial Public Class ReportDocument
                                         ' base row lies on this page. So all wrapped lines of
                                         ' one record still print their part, and only a
                                         ' following record with the same value is suppressed.
-                                        If rsTemp.Rows(Me.GridRowCurrent + 1)("C合计性质").ToString() <> "2折行项" AndAlso intGridRow >= Me.PageNumberCurrent * (Me.GridPrintRows - 1) Then GridColumnIsNoRowLineValue(intRowCurrent) = strGridGroupValue
+                                        If rsTemp.Rows(Me.GridRowCurrent + 1)("C合计性质").ToString() <> "2折行项" AndAlso intGridRow >= Me.PageNumberCurrent * (Me.GridPrintRows - 1) Then GridColumnIsNoRowLineValue(intGridColumn) = strGridGroupValue
                                     Else
-                                        GridColumnIsNoRowLineValue(intRowCurrent) = strGridGroupValue '最后一行
+                                        GridColumnIsNoRowLineValue(intGridColumn) = strGridGroupValue '最后一行
                                     End If
                                 End If
                             Else
                                 If rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "0明细项" OrElse rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "1统计项" OrElse rsTemp.Rows(Me.GridRowCurrent)("C合计性质").ToString() = "2折行项" Then
                                     If iGridRow > 0 Then
                                         If rsTemp.Rows(Me.GridRowCurrent - 1)("C合计性质").ToString() = "0明细项" OrElse rsTemp.Rows(Me.GridRowCurrent - 1)("C合计性质").ToString() = "1统计项" OrElse rsTemp.Rows(Me.GridRowCurrent - 1)("C合计性质").ToString() = "2折行项" Then
-                                            g.DrawLine(SharpPenGridNoLine, CSng(intRowLeft + 0.5), CSng(intRowHeight), CSng(intRowLeft + Me.GridColumnPrintWidth(intRowCurrent) - 0.5), CSng(intRowHeight))
+                                            g.DrawLine(SharpPenGridNoLine, CSng(intRowLeft + 0.5), CSng(intRowHeight), CSng(intRowLeft + Me.GridColumnPrintWidth(intGridColumn) - 0.5), CSng(intRowHeight))
                                         End If
                                     End If
                                 End If '确定画无线线
@@ -467,15 +467,15 @@ Partial Public Class ReportDocument
                             g.DrawString(strTemp, Me.FontGrid, Brushes.Black, rectfTextPrint, strFormatCtl)
 
                         End If
-                        intRowLeft = CType(intRowLeft + Me.GridColumnPrintWidth(intRowCurrent), Integer)
+                        intRowLeft = CType(intRowLeft + Me.GridColumnPrintWidth(intGridColumn), Integer)
                         '输出表格
-                    Next intRowCurrent
+                    Next intGridColumn
                     intRowHeight = intRowHeight + Me.mRowHeightGrid
                 Next
 
                 ' Number of data rows drawn on this cell. It sets the border height and the
                 ' page-number position.
-                iBegainRowTemp = iGridRow
+                iGridRowsPrinted = iGridRow
 
                 '输出大写时 
                 If Len(Me.mGridChineseField) > 0 Then
@@ -571,7 +571,7 @@ Partial Public Class ReportDocument
                 rcTextPrint = rcText
                 g.DrawRectangle(SharpPenGridBorderLine, rcTextPrint)
 
-                rcText = New Rectangle(intLeft, intTop, intRowLeft - intLeft, Me.mRowHeightGrid * (iBegainRowTemp + 1 + IIf(Me.IsPrintFieldGroup, 1, 0)))
+                rcText = New Rectangle(intLeft, intTop, intRowLeft - intLeft, Me.mRowHeightGrid * (iGridRowsPrinted + 1 + IIf(Me.IsPrintFieldGroup, 1, 0)))
                 rcTextPrint = rcText
                 g.DrawRectangle(SharpPenGridBorderLine, rcTextPrint)
                 ' Sheet index from the global cell number. Example: pagination 2, page 3,
@@ -583,7 +583,7 @@ Partial Public Class ReportDocument
                     ' Anchored to the cell bottom plus 30, then raised by one row per unused
                     ' grid row. Example: bottom 1000, GridPrintRows 20, no capitals, 15 rows,
                     ' row 20 and font 15 give 1030 - 80 - 12 = 938.
-                    rectfText = New RectangleF(intLeft, CType(intHeight - (Me.GridPrintRows - IIf(Len(Me.mGridChineseField) > 0, 2, 1) - iBegainRowTemp) * Me.mRowHeightGrid - CType(Me.mFontHeightFooter * 0.8, Integer), Single), intWidth, Me.mFontHeightFooter)
+                    rectfText = New RectangleF(intLeft, CType(intHeight - (Me.GridPrintRows - IIf(Len(Me.mGridChineseField) > 0, 2, 1) - iGridRowsPrinted) * Me.mRowHeightGrid - CType(Me.mFontHeightFooter * 0.8, Integer), Single), intWidth, Me.mFontHeightFooter)
                     rectfTextPrint = rectfText
                     ' Reads 第n页/共m页, or 第n页之k/共m页 when a page is split into several horizontal
                     ' slices.
@@ -603,7 +603,7 @@ Partial Public Class ReportDocument
                 ' State advance after each cell. On the sheet's last cell with the last paper
                 ' reached, nothing moves. Otherwise either the next page starts at column 0,
                 ' or the next horizontal slice of the same page starts after intColCurrent.
-                ' iDirect becomes True only when the sheet's last cell was used and work
+                ' bHasMorePages becomes True only when the sheet's last cell was used and work
                 ' remains.
                 If i = Me.mPaperRows * Me.mPaperCols - 1 AndAlso Me.PaperNumberCurrent >= Me.PaperNumberEnd Then
                     '最后一个纸张且到了纸张编号的最后时 
@@ -613,7 +613,7 @@ Partial Public Class ReportDocument
                     Me.PageNumberPaginationCurrent = 0
 
                     If Me.GridRowCurrent >= CType(rsTemp.DefaultView.Count - 1, Integer) Then
-                        iDirect = False
+                        bHasMorePages = False
                         ' After Exit For, i + 1 is the next free cell, and that is stored as
                         ' PageNumberPaginationBegain. When the loop ends normally, i equals
                         ' the cell count, so the start wraps to 0.
@@ -621,18 +621,18 @@ Partial Public Class ReportDocument
                         Exit For
                     Else
                         If i = Me.mPaperRows * Me.mPaperCols - 1 Then
-                            iDirect = True
+                            bHasMorePages = True
                         Else
-                            iDirect = False
+                            bHasMorePages = False
                         End If
                     End If
                 Else
                     Me.PageNumberPaginationCurrent += 1
                     Me.GridColCurrent = intColCurrent + 1
                     If i = Me.mPaperRows * Me.mPaperCols - 1 Then
-                        iDirect = True
+                        bHasMorePages = True
                     Else
-                        iDirect = False
+                        bHasMorePages = False
                     End If
                 End If
                 rsTemp = Nothing
@@ -640,7 +640,7 @@ Partial Public Class ReportDocument
             Me.PageNumberPaginationBegain = i Mod (Me.mPaperRows * Me.mPaperCols)
             ' In preview, or when another sheet is still needed for this name, the function
             ' returns without moving to the next page name.
-            If IsPreview OrElse iDirect Then Return iDirect
+            If IsPreview OrElse bHasMorePages Then Return bHasMorePages
             Me.PageNameCurrent += 1
             If Me.PageNameCurrent <= Me.PageNameA.Length - 1 Then
                 ' Restarts the next page name at sheet PaperNumberStart. The global cell
@@ -674,17 +674,17 @@ Partial Public Class ReportDocument
                     End If
                 Next
                 ' If this sheet already holds cells, the rest is filled at once with the next
-                ' page name. The nested call's return value is not used, and iDirect is then
+                ' page name. The nested call's return value is not used, and bHasMorePages is then
                 ' always True.
                 If Me.PageNumberPaginationBegain > 0 Then PrintOut(g)
-                iDirect = True
+                bHasMorePages = True
             End If
         Catch ex As Exception
-            ' Errors are shown and not rethrown; the function then returns iDirect as it
+            ' Errors are shown and not rethrown; the function then returns bHasMorePages as it
             ' stands.
             Windows.Forms.MessageBox.Show("打印过程发生错误,错误信息:" & ex.Message & ControlChars.Lf & ex.StackTrace, "打印", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Exclamation)
         End Try
-        Return iDirect
+        Return bHasMorePages
     End Function
 
 #End Region
