@@ -48,7 +48,7 @@ Partial Public Class ReportDocument
             ' so this prefix is 4 to 6 characters long; a single-digit month and day give 4.
             Dim strYearMonthDay As String = (System.DateTime.Now.Year.ToString() + System.DateTime.Now.Month.ToString() + System.DateTime.Now.Day.ToString).Substring(2)
             Dim i As Integer
-            Dim strFileName, strExt As String
+            Dim strFileName, strEmailAddress As String
             For i = 0 To 100
                 ' Right(100 + i + 1, 2) yields a two-digit sequence number: i = 0 gives "01", i =
                 ' 98 gives "99", i = 99 gives "00" and i = 100 gives "01" again. If no number is
@@ -190,15 +190,15 @@ Partial Public Class ReportDocument
                     ' complete before the mail step points the user to it.
                     sWrite.Close()
                     If strExt1.ToLower = "eml" Then
-                        strExt = InputBox("请输入接收报表的Email地址:", "发送报表到Email地址", "recipient@mail.example")
+                        strEmailAddress = InputBox("请输入接收报表的Email地址:", "发送报表到Email地址", "recipient@mail.example")
                         ' A blank address, which is also what Cancel returns, ends here. The .htm
                         ' file is already written.
-                        If Len(strExt) = 0 Then
+                        If Len(strEmailAddress) = 0 Then
                             Exit Sub
                         End If
                         Dim strCommand, strParam, strDirectory, strOpt As String
                         strOpt = "Open"
-                        strParam = "mailto:" + strExt + "?subject=" + Uri.EscapeDataString(mPageTitle + "(" + mPageSubTitle + ")") + "&body=" + "报" + "表" + "," + "请" + "手" + "动" + "增" + "加" + "刚" + "才" + "保" + "存" + "的" + "文" + "件" + "作" + "为" + "附" + "件" + "."
+                        strParam = "mailto:" + strEmailAddress + "?subject=" + Uri.EscapeDataString(mPageTitle + "(" + mPageSubTitle + ")") + "&body=" + "报" + "表" + "," + "请" + "手" + "动" + "增" + "加" + "刚" + "才" + "保" + "存" + "的" + "文" + "件" + "作" + "为" + "附" + "件" + "."
                         strCommand = Nothing
                         strDirectory = Nothing
                         ' Opening a mailto: link starts the default mail handler with the subject
