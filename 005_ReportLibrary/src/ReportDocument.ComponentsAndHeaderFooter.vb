@@ -110,7 +110,7 @@ Partial Public Class ReportDocument
             For i = 0 To mstrHeaderFooterFieldCodeA.Length - 1
                 ' Brackets are escaped so "[code]" is matched literally in the pattern, not as a
                 ' character class.
-                strTemp = PublicString.KHReplacestr(strTemp, mstrHeaderFooterFieldCodeA(i).ToString.Replace("[", "\[").Replace("]", "\]"), mstrHeaderFooterFieldNameA(i), True)
+                strTemp = PublicString.KHReplacestr(strTemp, mstrHeaderFooterFieldCodeA(i).Replace("[", "\[").Replace("]", "\]"), mstrHeaderFooterFieldNameA(i), True)
             Next
         End If
         Return strTemp
@@ -123,7 +123,7 @@ Partial Public Class ReportDocument
             For i = 0 To mstrHeaderFooterFieldCodeA.Length - 1
                 ' Produces "Name: value". A " 0:00:00" time part is removed so date-only values
                 ' print without midnight.
-                strTemp = PublicString.KHReplacestr(strTemp, mstrHeaderFooterFieldCodeA(i).ToString.Replace("[", "\[").Replace("]", "\]"), mstrHeaderFooterFieldNameA(i).Replace("[", "").Replace("]", "") & ": " & mstrHeaderFooterFieldValueA(i).Replace(" 0:00:00", ""), True)
+                strTemp = PublicString.KHReplacestr(strTemp, mstrHeaderFooterFieldCodeA(i).Replace("[", "\[").Replace("]", "\]"), mstrHeaderFooterFieldNameA(i).Replace("[", "").Replace("]", "") & ": " & mstrHeaderFooterFieldValueA(i).Replace(" 0:00:00", ""), True)
             Next
         End If
         Return strTemp
@@ -134,7 +134,7 @@ Partial Public Class ReportDocument
         If Len(strTemp) > 0 Then
             If mstrHeaderFooterFieldCodeA Is Nothing Then Call GetHeaderFooterFieldA()
             For i = 0 To mstrHeaderFooterFieldCodeA.Length - 1
-                strTemp = PublicString.KHReplacestr(strTemp, mstrHeaderFooterFieldNameA(i).ToString.Replace("[", "\[").Replace("]", "\]"), mstrHeaderFooterFieldCodeA(i), True)
+                strTemp = PublicString.KHReplacestr(strTemp, mstrHeaderFooterFieldNameA(i).Replace("[", "\[").Replace("]", "\]"), mstrHeaderFooterFieldCodeA(i), True)
             Next
         End If
         Return strTemp
@@ -156,7 +156,7 @@ Partial Public Class ReportDocument
                 For i = 0 To mstrHeaderFooterFieldCodeA.Length - 1
                     ' Reverses HeaderFooterCodeToValue only where the value was followed by "}":
                     ' it lazily matches "Name: ...}" up to the first brace and restores "[code]}".
-                    strTemp = PublicString.KHReplacestr(strTemp, mstrHeaderFooterFieldNameA(i).ToString.Replace("[", "").Replace("]", "") & ":\ [\s\S]*?\}", mstrHeaderFooterFieldCodeA(i) & "}", True)
+                    strTemp = PublicString.KHReplacestr(strTemp, mstrHeaderFooterFieldNameA(i).Replace("[", "").Replace("]", "") & ":\ [\s\S]*?\}", mstrHeaderFooterFieldCodeA(i) & "}", True)
                 Next
             End If
         End If
@@ -230,7 +230,7 @@ Partial Public Class ReportDocument
                 End If
             Next
         End If
-        Return strTemp.ToString
+        Return strTemp
     End Function
 
     Public Function GridFieldStyleSort(ByVal strFields) As String

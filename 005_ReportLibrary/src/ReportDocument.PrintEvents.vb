@@ -169,10 +169,8 @@ Partial Public Class ReportDocument
         MarginBoundsBottom = IIf(DefaultPageSettings.Landscape, DefaultPageSettings.PaperSize.Width, DefaultPageSettings.PaperSize.Height) - DefaultPageSettings.Margins.Bottom
 
         If IsPreview Then
-          Dim i As Integer
-          i = PaperNumberTotal * PageNameA.Length
           ' In preview the document name holds the total sheet count.
-          DocumentName = i.ToString
+          DocumentName = (PaperNumberTotal * PageNameA.Length).ToString
         Else
           DocumentName = IIf(_ReportName = Nothing, _PageTitle, _ReportName)
         End If

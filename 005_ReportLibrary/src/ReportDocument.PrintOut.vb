@@ -196,7 +196,7 @@ Partial Public Class ReportDocument
                     ' At this point GridRowCurrent holds the row before this page's first row,
                     ' so GridRowCurrent + 1 is the first row. The scan walks back from it to
                     ' the nearest detail or subtotal row to build the group text.
-                    If Len(Me.mGridPaginationFields) > 0 AndAlso Me.GridRowCurrent + 1 <= CType(Me.mPageTable.Rows.Count - 1, Integer) Then
+                    If Len(Me.mGridPaginationFields) > 0 AndAlso Me.GridRowCurrent + 1 <= Me.mPageTable.Rows.Count - 1 Then
                         For j = GridRowCurrent + 1 To 0 Step -1
                             If Me.mPageTable.Rows(j)("C合计性质") = "0明细项" OrElse Me.mPageTable.Rows(j)("C合计性质") = "1统计项" Then
                                 strGridGroup = JoinFieldValue(Me.mPageTable.Rows(j), Me.GridPaginationFieldA, Me.GridPaginationFieldPosA, Me.GridPaginationFieldLenA, Me.GridPaginationFieldNameA, Me.mGridSelectStyle)
@@ -371,7 +371,7 @@ Partial Public Class ReportDocument
                         rectfText = New RectangleF(intRowLeft, intRowHeight + CType((Me.mRowHeightGrid - Me.mFontHeightGrid) / 2, Integer), rcTextPrint.Width, Me.mFontHeightGrid)
                         rectfTextPrint = rectfText
                         g.DrawString(Me.GridPrintFieldTitleA(intTemp).Trim, fontSubTitle, Brushes.Black, rectfTextPrint, strFormatCtl) '标题
-                        intRowLeft = CType(intRowLeft + Me.GridColumnPrintWidth(intTemp), Integer)
+                        intRowLeft = intRowLeft + Me.GridColumnPrintWidth(intTemp)
                     Next
                 End If
                 intRowHeight += Me.mRowHeightGrid
@@ -467,7 +467,7 @@ Partial Public Class ReportDocument
                             g.DrawString(strTemp, Me.FontGrid, Brushes.Black, rectfTextPrint, strFormatCtl)
 
                         End If
-                        intRowLeft = CType(intRowLeft + Me.GridColumnPrintWidth(intGridColumn), Integer)
+                        intRowLeft = intRowLeft + Me.GridColumnPrintWidth(intGridColumn)
                         '输出表格
                     Next intGridColumn
                     intRowHeight = intRowHeight + Me.mRowHeightGrid
@@ -612,7 +612,7 @@ Partial Public Class ReportDocument
                     Me.GridColCurrent = 0
                     Me.PageNumberPaginationCurrent = 0
 
-                    If Me.GridRowCurrent >= CType(rsTemp.DefaultView.Count - 1, Integer) Then
+                    If Me.GridRowCurrent >= rsTemp.DefaultView.Count - 1 Then
                         bHasMorePages = False
                         ' After Exit For, i + 1 is the next free cell, and that is stored as
                         ' PageNumberPaginationBegain. When the loop ends normally, i equals

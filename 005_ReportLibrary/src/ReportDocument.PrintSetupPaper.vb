@@ -694,7 +694,7 @@ Partial Public Class ReportDocument
                     .AcceptChanges()
                 End With
 
-                intPageTotal = CInt(_PageTable.Rows.Count.ToString())
+                intPageTotal = _PageTable.Rows.Count
 
                 mPageTable = KHTableCopy(mPageTable, Nothing, Nothing, "B排序项目,C合计性质", Nothing, Nothing)
             Else

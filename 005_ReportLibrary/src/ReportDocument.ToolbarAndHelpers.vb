@@ -392,7 +392,7 @@ Partial Public Class ReportDocument
         Optional ByVal strValues As String = Nothing, Optional ByVal blnReturnControlStr As Boolean = False) As String
         Dim Separators(0) As Char
         Dim strSs() As String
-        Dim strS, strP1, strP2, strS1, strS2 As String
+        Dim strS, strP2, strS1, strS2 As String
         Dim Ls, I, J As Integer
         DeleteSubstrNotInParent = ""
         If Len(strSubstrs) = 0 OrElse Len(strParents) = 0 Then
