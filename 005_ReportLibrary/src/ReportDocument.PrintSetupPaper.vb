@@ -142,7 +142,7 @@ Partial Public Class ReportDocument
                     ' shortest. With sum fields A,B, the first pass groups on A+B and the second
                     ' on A alone. Only runs of equal consecutive values form a group.
                     For intColCount = GridSumFieldA.Length - 1 To 0 Step -1
-                        Dim strFieldName(intColCount + 1 - 1) As String
+                        Dim strFieldName(intColCount) As String
                         System.Array.Copy(GridSumFieldA, strFieldName, intColCount + 1)
                         intRowCount = 0
                         Do While intRowCount <= intLine
@@ -195,9 +195,9 @@ Partial Public Class ReportDocument
             If GridPrintFieldA Is Nothing Then
 
             Else
-                ReDim GridSelectStyleA(GridPrintFieldA.Length - 1 + 1 - 1)
-                ReDim GridPrintFieldGroupA(GridPrintFieldA.Length - 1 + 1 - 1)
-                ReDim GridPrintFieldTitleA(GridPrintFieldA.Length - 1 + 1 - 1)
+                ReDim GridSelectStyleA(GridPrintFieldA.Length - 1)
+                ReDim GridPrintFieldGroupA(GridPrintFieldA.Length - 1)
+                ReDim GridPrintFieldTitleA(GridPrintFieldA.Length - 1)
                 IsPrintFieldGroup = False
                 For i = 0 To GridPrintFieldA.Length - 1
                     ' 得到输出的标题的属性
@@ -234,7 +234,7 @@ Partial Public Class ReportDocument
                                 GridColumnIsNoRowLine, GridColumnHeaderWidth, GridColumnOptimizationWidth,
                                 GridColumnContentWidth, GridColumnMaxLength, FontGrid, g,
                                 mGridSelectStyle)
-                ReDim GridColumnPrintWidth(GridPrintFieldA.Length - 1 + 1 - 1)
+                ReDim GridColumnPrintWidth(GridPrintFieldA.Length - 1)
             End If
 
             intPageTotal = mPageTable.Rows.Count

@@ -214,9 +214,7 @@ Partial Public Class ReportDocument
             '====================================================================
             mGridTotalFields = DeleteSubstrNotInParent(mGridTotalFields, mGridPrintFields, Nothing, False)
             If Len(mGridTotalFields) > 0 Then
-                If Len(mGridTotalFields) > 0 Then
-                    GridTotalFieldA = mGridTotalFields.Split(New Char() {","c})
-                End If
+                GridTotalFieldA = mGridTotalFields.Split(New Char() {","c})
             End If
 
             '====================================================================
@@ -456,7 +454,7 @@ Partial Public Class ReportDocument
                                         mGridSelectStyle = mGridSelectStyle & "," & mStr01 & ".Group=" & mStr02
 
                                         '在确定新行位置
-                                        ReDim Preserve GridPrintFieldA(GridPrintFieldA.Length + 1 - 1)
+                                        ReDim Preserve GridPrintFieldA(GridPrintFieldA.Length)
                                         iPos2 = KHArrayIndexof(GridPrintFieldA, GridRowToColFieldA(iCol + 1))
                                         If iPos2 < 0 Then
                                             GridPrintFieldA(GridPrintFieldA.Length - 1) = mStr01
@@ -481,7 +479,7 @@ Partial Public Class ReportDocument
 
                                         ' Every pivot column becomes a total field, so statistics
                                         ' rows sum it.
-                                        ReDim Preserve GridTotalFieldA(GridTotalFieldA.Length + 1 - 1)
+                                        ReDim Preserve GridTotalFieldA(GridTotalFieldA.Length)
                                         GridTotalFieldA(GridTotalFieldA.Length - 1) = mStr01
                                         mGridTotalFields = mGridTotalFields & IIf(Len(mGridTotalFields) = 0, "", ",") & mStr01
                                         strNewCol = mStr01
@@ -713,7 +711,7 @@ Partial Public Class ReportDocument
                                         ' and the print field.
                                         newCol.ColumnName = arrStr(0).PadLeft(strLen)
                                         .Columns.Add(newCol)
-                                        ReDim Preserve GridPrintFieldA(GridPrintFieldA.Length + 1 - 1)
+                                        ReDim Preserve GridPrintFieldA(GridPrintFieldA.Length)
                                         GridPrintFieldA(GridPrintFieldA.Length - 1) = arrStr(0).PadLeft(strLen)
                                         mGridPrintFields = mGridPrintFields & IIf(Len(mGridPrintFields) = 0, "", ",") _
                                                             & arrStr(0).PadLeft(strLen)
