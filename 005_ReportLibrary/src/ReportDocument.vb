@@ -11,7 +11,7 @@ Partial Public Class ReportDocument
 
 #End Region
 
-    Private isChangeQue As Boolean = False
+    Private IsFooterStringMarginAdded As Boolean = False
     ''' <summary>
     ''' Created with the instance, before the constructor body runs, so the dialog already exists
     ''' when the toolbar buttons are added.
@@ -724,8 +724,8 @@ Partial Public Class ReportDocument
                 Dim tstr1 As String = PDPropertys
                 PutPDPropertys("GridIsPageTotal", Value.ToString, tstr1)
                 PDPropertys = tstr1
-                ' Mended: raised IsPaperChange only, though the table phase reads it (the grand
-                ' total level), so turning it on after a layout dropped the last subtotal row.
+                ' The table phase reads this switch (the grand total level), so it raises
+                ' IsTableChange rather than IsPaperChange.
                 IsTableChange = True
             End If
         End Set

@@ -392,7 +392,7 @@ Partial Public Class ReportDocument
         Optional ByVal strValues As String = Nothing, Optional ByVal blnReturnControlStr As Boolean = False) As String
         Dim Separators(0) As Char
         Dim strSs() As String
-        Dim strS, strP1, strP2, strS1, strS2 As String
+        Dim strS, strP2, strS1, strS2 As String
         Dim Ls, I, J As Integer
         DeleteSubstrNotInParent = ""
         If Len(strSubstrs) = 0 OrElse Len(strParents) = 0 Then
@@ -485,7 +485,7 @@ Partial Public Class ReportDocument
                     ColumnAlign(K) = GetSelectStyle(ColumnName(K) & ".Align", selectStyle, "") '获取对齐方式
                     If Len(ColumnAlign(K)) = 0 Then  'select style里面没有,默认为右对齐
                         '数字
-                        If ",Int16,Int32,Int64,Single,Decimal,".IndexOf("," & ColumnDataType(K) & ",") >= 0 Then
+                        If ("," & cstrDataTypeNameNumber & ",").IndexOf("," & ColumnDataType(K) & ",") >= 0 Then
                             ColumnAlign(K) = "右对齐"
                         Else
                             ColumnAlign(K) = "左对齐"

@@ -98,7 +98,7 @@ Partial Public Class ReportDocument
                 For iCol = 0 To .Columns.Count - 1
                     ' Byte[] columns are skipped: they never become selectable and get no decimal
                     ' setting.
-                    If ",Byte[],".IndexOf("," & .Columns(iCol).DataType.Name & ",") < 0 Then
+                    If ("," & cstrDataTypeNameNoPrint & ",").IndexOf("," & .Columns(iCol).DataType.Name & ",") < 0 Then
                         If .Rows.Count > 0 Then
                             ' A column is dropped only when null removal is requested and
                             ' TableColIsNull reports it empty. With no rows, every column is kept.
@@ -129,9 +129,9 @@ Partial Public Class ReportDocument
                                 ' Decimal columns take the digit count after the point in the
                                 ' first value that has one, e.g. "12.50" gives 5 - 2 - 1 = 2.
                                 ' Other types, Double included, get no FieldDec.
-                                If ",Int16,Int32,Int64,Single,Decimal,".IndexOf("," & .Columns(iCol).DataType.Name & ",") >= 0 Then
+                                If ("," & cstrDataTypeNameNumber & ",").IndexOf("," & .Columns(iCol).DataType.Name & ",") >= 0 Then
                                     iDec = 0
-                                    If ",Int16,Int32,Int64,".IndexOf("," & .Columns(iCol).DataType.Name & ",") < 0 Then
+                                    If ("," & cstrDataTypeNameInteger & ",").IndexOf("," & .Columns(iCol).DataType.Name & ",") < 0 Then
 
                                         For iRow = 0 To .Rows.Count - 1
                                             mStr = .Rows(iRow).Item(iCol).ToString
@@ -160,8 +160,8 @@ Partial Public Class ReportDocument
             Do While True
                 index0 = mGridSelectStyle.IndexOf("NewFieldCode=", index0)
                 If index0 >= 0 Then
-                    ' Mended: the count 1 was missing, so KhSubstr returned the "next" item of its
-                    ' process-wide counter instead of the first.
+                    ' The count 1 asks KhSubstr for the first item. Without a count it would return
+                    ' the "next" item of its process-wide counter.
                     KhSubstr(mGridSelectStyle.Substring(index0), ",", mStr01, 1)
                     mStr01 = mStr01.Substring(Len("NewFieldCode="))
                     ' A computed column is created only when it is also in the print field list.
@@ -214,9 +214,7 @@ Partial Public Class ReportDocument
             '====================================================================
             mGridTotalFields = DeleteSubstrNotInParent(mGridTotalFields, mGridPrintFields, Nothing, False)
             If Len(mGridTotalFields) > 0 Then
-                If Len(mGridTotalFields) > 0 Then
-                    GridTotalFieldA = mGridTotalFields.Split(New Char() {","c})
-                End If
+                GridTotalFieldA = mGridTotalFields.Split(New Char() {","c})
             End If
 
             '====================================================================
@@ -456,7 +454,7 @@ Partial Public Class ReportDocument
                                         mGridSelectStyle = mGridSelectStyle & "," & mStr01 & ".Group=" & mStr02
 
                                         '在确定新行位置
-                                        ReDim Preserve GridPrintFieldA(GridPrintFieldA.Length + 1 - 1)
+                                        ReDim Preserve GridPrintFieldA(GridPrintFieldA.Length)
                                         iPos2 = KHArrayIndexof(GridPrintFieldA, GridRowToColFieldA(iCol + 1))
                                         If iPos2 < 0 Then
                                             GridPrintFieldA(GridPrintFieldA.Length - 1) = mStr01
@@ -481,13 +479,13 @@ Partial Public Class ReportDocument
 
                                         ' Every pivot column becomes a total field, so statistics
                                         ' rows sum it.
-                                        ReDim Preserve GridTotalFieldA(GridTotalFieldA.Length + 1 - 1)
+                                        ReDim Preserve GridTotalFieldA(GridTotalFieldA.Length)
                                         GridTotalFieldA(GridTotalFieldA.Length - 1) = mStr01
                                         mGridTotalFields = mGridTotalFields & IIf(Len(mGridTotalFields) = 0, "", ",") & mStr01
                                         strNewCol = mStr01
                                     Else
                                         intPos = strAll.IndexOf("," & mStr01 & "=")
-                                        ' Mended: the count 1 was missing (see the NewFieldCode step).
+                                        ' The count 1 asks for the first item, as in the NewFieldCode step.
                                         KhSubstr(strAll.Substring(intPos + Len(mStr01) + 2), ",", strNewCol, 1)
                                     End If
 
@@ -589,7 +587,7 @@ Partial Public Class ReportDocument
                     With mPageTable
                         For iCol = 0 To GridPrintFieldA.Length - 1
                             '查找名称列的列名,主要是对单位名称的查找,方便汇总时标识
-                            If ",String,".IndexOf("," & .Columns(GridPrintFieldA(iCol)).DataType.Name & ",") >= 0 Then
+                            If ("," & cstrDataTypeNameString & ",").IndexOf("," & .Columns(GridPrintFieldA(iCol)).DataType.Name & ",") >= 0 Then
                                 GridTotalFieldName = .Columns(GridPrintFieldA(iCol)).ColumnName
                                 Exit For
                             End If
@@ -713,7 +711,7 @@ Partial Public Class ReportDocument
                                         ' and the print field.
                                         newCol.ColumnName = arrStr(0).PadLeft(strLen)
                                         .Columns.Add(newCol)
-                                        ReDim Preserve GridPrintFieldA(GridPrintFieldA.Length + 1 - 1)
+                                        ReDim Preserve GridPrintFieldA(GridPrintFieldA.Length)
                                         GridPrintFieldA(GridPrintFieldA.Length - 1) = arrStr(0).PadLeft(strLen)
                                         mGridPrintFields = mGridPrintFields & IIf(Len(mGridPrintFields) = 0, "", ",") _
                                                             & arrStr(0).PadLeft(strLen)

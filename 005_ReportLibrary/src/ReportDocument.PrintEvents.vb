@@ -56,11 +56,11 @@ Partial Public Class ReportDocument
         SetPaperName(DefaultPageSettings.PaperSize.PaperName, DefaultPageSettings.PaperSize.Width * 254, DefaultPageSettings.PaperSize.Height * 254)
       End If
 
-      ' isChangeQue puts the 30-unit reserve for the extra footer line onto the bottom margin
-      ' only once, before the layout below reads the margins.
-      If PageFooterString Is Nothing = False AndAlso isChangeQue = False Then
+      ' IsFooterStringMarginAdded puts the 30-unit reserve for the extra footer line onto the
+      ' bottom margin only once, before the layout below reads the margins.
+      If PageFooterString Is Nothing = False AndAlso IsFooterStringMarginAdded = False Then
         DefaultPageSettings.Margins.Bottom = DefaultPageSettings.Margins.Bottom + 30
-        isChangeQue = True
+        IsFooterStringMarginAdded = True
       End If
       If IsTableChange Then
         IsTableChange = False
@@ -97,7 +97,7 @@ Partial Public Class ReportDocument
 
       ' IIf evaluates both branches, so PageNameA must hold one to ten names even when PageName
       ' is empty.
-      pdlg.Text = _ReportName & "--" & "打" & "印" & "预" & "览" & "分" & "为" & " " & PageNumberTotal & " " & "页" & ", " & IIf(PageNumberPagination = 1, "", "每页有 " & PageNumberPagination & " " & "分" & "页" & ",") & IIf(Len(PageName) = 0, "", "输出一式 " & "一二三四五六七八九十".Substring(PageNameA.Length - 1, 1) & " " & "份" & ",") & "总共需要" & PaperName & IIf(DefaultPageSettings.Landscape, "横向", "纵向") & "打印纸 " & PaperNumberTotal * PageNameA.Length & " 张,运算时间" & NoteTickCount("") & IIf(Len(GridPrintWhere) = 0, ", 无过滤条件", ",有过滤条件: " & GridPrintWhere)
+      pdlg.Text = _ReportName & "--" & "打" & "印" & "预" & "览" & "分" & "为" & " " & PageNumberTotal & " " & "页" & ", " & IIf(PageNumberPagination = 1, "", "每页有 " & PageNumberPagination & " " & "分" & "页" & ",") & IIf(Len(PageName) = 0, "", "输出一式 " & cstrChineseNumberName.Substring(PageNameA.Length - 1, 1) & " " & "份" & ",") & "总共需要" & PaperName & IIf(DefaultPageSettings.Landscape, "横向", "纵向") & "打印纸 " & PaperNumberTotal * PageNameA.Length & " 张,运算时间" & NoteTickCount("") & IIf(Len(GridPrintWhere) = 0, ", 无过滤条件", ",有过滤条件: " & GridPrintWhere)
 
       '打印范围'
       Select Case PrinterSettings.PrintRange
@@ -169,10 +169,8 @@ Partial Public Class ReportDocument
         MarginBoundsBottom = IIf(DefaultPageSettings.Landscape, DefaultPageSettings.PaperSize.Width, DefaultPageSettings.PaperSize.Height) - DefaultPageSettings.Margins.Bottom
 
         If IsPreview Then
-          Dim i As Integer
-          i = PaperNumberTotal * PageNameA.Length
           ' In preview the document name holds the total sheet count.
-          DocumentName = i.ToString
+          DocumentName = (PaperNumberTotal * PageNameA.Length).ToString
         Else
           DocumentName = IIf(_ReportName = Nothing, _PageTitle, _ReportName)
         End If
